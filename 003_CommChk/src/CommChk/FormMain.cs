@@ -1,3 +1,4 @@
+extern alias Dialogs;
 using System;
 using System.Text;
 using System.Drawing;
@@ -61,6 +62,8 @@ namespace CommChk
 		public FormMain()
 		{
 			InitializeComponent();
+			// The About box shows the edition from the Dialogs library's own AppValue.
+			Dialogs::CommChk.AppValue.EditionName = AppValue.EditionName;
 		}
 
 		#endregion

@@ -1,3 +1,4 @@
+extern alias Dialogs;
 using System;
 using System.Drawing;
 using System.ComponentModel;
@@ -159,6 +160,8 @@ namespace CommChk
 			// Windows フォーム デザイナ サポートに必要です。
 			//
 			this.InitializeComponent();
+			// The About box shows the edition from the Dialogs library's own AppValue.
+			Dialogs::CommChk.AppValue.EditionName = AppValue.EditionName;
 		}
 
 		/// <summary>

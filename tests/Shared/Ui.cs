@@ -1,0 +1,241 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+using Xunit;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+/// <summary>
+/// Runs a program's main window on a UI thread of its own, as the program does, and drives it
+/// from the test thread as a user would. A timer on the UI thread answers the modal dialogs the
+/// window opens, from Answers, else with the default answer: OK or Yes for a message box, Try
+/// for the licence dialog, Cancel for a file dialog, the accept button for the rest.
+/// </summary>
+public sealed class Ui : IDisposable
+{
+	public static readonly string IniPath = Path.Combine(Application.StartupPath, Application.ProductName + ".ini");
+	public static string PortDir { get { return Environment.GetEnvironmentVariable("COMMCHK_PORT_DIR"); } }
+	public static string SiteDir { get { return Environment.GetEnvironmentVariable("COMMCHK_SITE_DIR"); } }
+
+	/// <summary>For a message box: OK, Cancel, Yes or No. For a file dialog: the path, "" to cancel.
+	/// For the licence dialog: Try, Exit, or a key to register.</summary>
+	public readonly Queue<string> Answers = new Queue<string>();
+	public readonly List<string> Messages = new List<string>();
+	public readonly List<Form> Dialogs = new List<Form>();
+	public readonly List<Exception> Errors = new List<Exception>();
+	public Form Form;
+	readonly HashSet<Form> _answered = new HashSet<Form>();
+	readonly ManualResetEvent _shown = new ManualResetEvent(false);
+	readonly ManualResetEvent _closed = new ManualResetEvent(false);
+	static Ui _current;
+
+	static Ui()
+	{
+		Application.ThreadException += (s, e) => _current.Errors.Add(e.Exception);
+	}
+
+	/// <summary>Starts the window with the given ini file text (none: a fresh start).</summary>
+	public static Ui Start<T>(string ini = null, params string[] answers) where T : Form, new()
+	{
+		var ui = new Ui();
+		_current = ui;
+		File.Delete(IniPath);
+		if (ini != null)
+		{
+			File.WriteAllText(IniPath, ini);
+		}
+		foreach (string a in answers)
+		{
+			ui.Answers.Enqueue(a);
+		}
+		var thread = new Thread(() =>
+		{
+			var timer = new System.Windows.Forms.Timer();
+			timer.Interval = 50;
+			timer.Tick += (s, e) => ui.Answer();
+			timer.Start();
+			ui.Form = new T();
+			ui.Form.Shown += (s, e) => ui._shown.Set();
+			Application.Run(ui.Form);
+			timer.Dispose();
+			ui._closed.Set();
+		});
+		thread.SetApartmentState(ApartmentState.STA);
+		thread.Start();
+		Assert.True(WaitHandle.WaitAny(new WaitHandle[] { ui._shown, ui._closed }, 30000) != WaitHandle.WaitTimeout, "the window did not open");
+		return ui;
+	}
+
+	public bool Closed { get { return _closed.WaitOne(0); } }
+
+	public Control Find(string name)
+	{
+		Control[] found = Form.Controls.Find(name, true);
+		Assert.True(found.Length == 1, "no control " + name);
+		return found[0];
+	}
+
+	public T Get<T>(Func<T> read)
+	{
+		return (T)Form.Invoke(read);
+	}
+
+	public string Text(string name)
+	{
+		return Get(() => Find(name).Text);
+	}
+
+	/// <summary>Queues the action on the UI thread and returns at once, since it may open a
+	/// dialog or run the program's loop.</summary>
+	public void Do(Action action)
+	{
+		Form.BeginInvoke(action);
+	}
+
+	/// <summary>Clicks a button, checkbox or menu item, the last found by its field name.</summary>
+	public void Click(string name)
+	{
+		Do(() =>
+		{
+			Control[] found = Form.Controls.Find(name, true);
+			object target = found.Length > 0 ? found[0] : Form.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance).GetValue(Form);
+			if (target is CheckBox)
+			{
+				((CheckBox)target).Checked = !((CheckBox)target).Checked;
+			}
+			else if (target is Button)
+			{
+				((Button)target).PerformClick();
+			}
+			else if (target is ToolStripItem)
+			{
+				((ToolStripItem)target).PerformClick();
+			}
+			else
+			{
+				((MenuItem)target).PerformClick();
+			}
+		});
+	}
+
+	/// <summary>Sets a text box's text and leaves it, as typing and tabbing away does.</summary>
+	public void Type(string name, string text)
+	{
+		Do(() =>
+		{
+			Control box = Find(name);
+			box.Focus();
+			box.Text = text;
+			Form.SelectNextControl(box, true, true, true, true);
+		});
+	}
+
+	public void Select(string name, int index)
+	{
+		Do(() => ((ComboBox)Find(name)).SelectedIndex = index);
+	}
+
+	public bool WaitFor(Func<bool> condition, int milliseconds = 5000)
+	{
+		DateTime end = DateTime.Now.AddMilliseconds(milliseconds);
+		while (DateTime.Now < end)
+		{
+			if (Closed || Get(condition))
+			{
+				return !Closed || condition();
+			}
+			Thread.Sleep(20);
+		}
+		return false;
+	}
+
+	public bool WaitForMessage(string start, int milliseconds = 5000)
+	{
+		return WaitFor(() => Messages.Exists(m => m.StartsWith(start)), milliseconds);
+	}
+
+	void Answer()
+	{
+		foreach (Form dialog in Application.OpenForms.Cast<Form>().ToList())
+		{
+			if (dialog == Form || !dialog.Visible || _answered.Contains(dialog) || !dialog.Modal)
+			{
+				continue;
+			}
+			_answered.Add(dialog);
+			string answer = Answers.Count > 0 ? Answers.Dequeue() : null;
+			Action click = null;
+			if (dialog.GetType().Name == "MessageBoxForm")
+			{
+				Messages.Add((string)dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(dialog));
+				DialogResult wanted = answer == null ? DialogResult.None : (DialogResult)Enum.Parse(typeof(DialogResult), answer);
+				foreach (Control c in dialog.Controls)
+				{
+					Button b = c as Button;
+					if (b != null && (b.DialogResult == wanted || (wanted == DialogResult.None && click == null)))
+					{
+						click = b.PerformClick;
+					}
+				}
+			}
+			else if (dialog.GetType().Name == "FormDlgLicense")
+			{
+				Dialogs.Add(dialog);
+				answer = answer ?? "Try";
+				if (answer == "Try" || answer == "Exit")
+				{
+					click = ((Button)dialog.Controls.Find("button" + answer, true)[0]).PerformClick;
+				}
+				else
+				{
+					_answered.Remove(dialog);
+					click = () =>
+					{
+						dialog.Controls.Find("textLicenseKey", true)[0].Text = answer;
+						((Button)dialog.Controls.Find("buttonRegister", true)[0]).PerformClick();
+					};
+				}
+			}
+			else if (dialog.GetType().Name == "DialogForm")
+			{
+				if (!string.IsNullOrEmpty(answer))
+				{
+					foreach (Control c in dialog.Controls)
+					{
+						if (c.GetType() == typeof(ComboBox) && ((ComboBox)c).DropDownStyle == ComboBoxStyle.DropDown)
+						{
+							c.Text = answer;
+						}
+					}
+					click = ((Button)dialog.AcceptButton).PerformClick;
+				}
+				else
+				{
+					click = ((Button)dialog.CancelButton).PerformClick;
+				}
+			}
+			else
+			{
+				Dialogs.Add(dialog);
+				click = ((Button)dialog.AcceptButton).PerformClick;
+			}
+			dialog.BeginInvoke(click);
+		}
+	}
+
+	/// <summary>Closes the window (answering its confirmation with OK) and fails the test on any
+	/// exception the window's handlers threw.</summary>
+	public void Dispose()
+	{
+		if (!Closed)
+		{
+			Do(() => Form.Close());
+		}
+		Assert.True(_closed.WaitOne(20000), "the window did not close");
+		Assert.Empty(Errors);
+	}
+}
