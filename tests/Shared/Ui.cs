@@ -62,6 +62,9 @@ public sealed class Ui : IDisposable
 			ui.Form.Shown += (s, e) => ui._shown.Set();
 			Application.Run(ui.Form);
 			timer.Dispose();
+			// The program leaves its dialogs to the finalizer, which under Mono fails when the
+			// test domain unloads.
+			ui.Dialogs.ForEach(d => d.Dispose());
 			ui._closed.Set();
 		});
 		thread.SetApartmentState(ApartmentState.STA);
