@@ -175,11 +175,10 @@ public sealed class Ui : IDisposable
 			if (dialog.GetType().Name == "MessageBoxForm")
 			{
 				Messages.Add((string)dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(dialog));
-				DialogResult wanted = answer == null ? DialogResult.None : (DialogResult)Enum.Parse(typeof(DialogResult), answer);
 				foreach (Control c in dialog.Controls)
 				{
 					Button b = c as Button;
-					if (b != null && (b.DialogResult == wanted || (wanted == DialogResult.None && click == null)))
+					if (b != null && (b.Text == answer || (answer == null && click == null)))
 					{
 						click = b.PerformClick;
 					}
@@ -195,11 +194,11 @@ public sealed class Ui : IDisposable
 				}
 				else
 				{
-					_answered.Remove(dialog);
 					click = () =>
 					{
 						dialog.Controls.Find("textLicenseKey", true)[0].Text = answer;
 						((Button)dialog.Controls.Find("buttonRegister", true)[0]).PerformClick();
+						_answered.Remove(dialog);
 					};
 				}
 			}

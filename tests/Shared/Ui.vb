@@ -168,10 +168,9 @@ Public NotInheritable Class Ui
             Select Case dialog.GetType().Name
                 Case "MessageBoxForm"
                     Messages.Add(CStr(dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog)))
-                    Dim wanted As DialogResult = If(reply Is Nothing, DialogResult.None, CType([Enum].Parse(GetType(DialogResult), reply), DialogResult))
                     For Each c As Control In dialog.Controls
                         Dim b As Button = TryCast(c, Button)
-                        If b IsNot Nothing AndAlso (b.DialogResult = wanted OrElse (wanted = DialogResult.None AndAlso click Is Nothing)) Then
+                        If b IsNot Nothing AndAlso (b.Text = reply OrElse (reply Is Nothing AndAlso click Is Nothing)) Then
                             click = AddressOf b.PerformClick
                         End If
                     Next
@@ -181,10 +180,10 @@ Public NotInheritable Class Ui
                     If reply = "Try" OrElse reply = "Exit" Then
                         click = AddressOf DirectCast(dialog.Controls.Find("button" & reply, True)(0), Button).PerformClick
                     Else
-                        _answered.Remove(dialog)
                         click = Sub()
                                     dialog.Controls.Find("textLicenseKey", True)(0).Text = reply
                                     DirectCast(dialog.Controls.Find("buttonRegister", True)(0), Button).PerformClick()
+                                    _answered.Remove(dialog)
                                 End Sub
                     End If
                 Case "DialogForm"

@@ -56,9 +56,12 @@ Public Class FormDlgLicense
                     ByVal sender As Object, ByVal e As System.EventArgs) _
                     Handles buttonRegister.Click
         ' The comparison is exact, so it is case-sensitive and does not trim the input. On a
-        ' match, the button's Yes result closes the dialog. On a mismatch, resetting DialogResult
-        ' to None keeps the dialog open.
-        If textLicenseKey.Text <> _licenseKey Then
+        ' match, the Yes result closes the dialog; it is set here, not on the button, since Mono
+        ' closes the dialog as soon as a button's result is set, before this handler runs. On a
+        ' mismatch, resetting DialogResult to None keeps the dialog open.
+        If textLicenseKey.Text = _licenseKey Then
+            Me.DialogResult = System.Windows.Forms.DialogResult.Yes
+        Else
             Dim s As String
 
             s = "Entered license key is not right.    "
