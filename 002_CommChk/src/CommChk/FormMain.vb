@@ -351,7 +351,7 @@ Namespace CommChk
                         ' after the previous write. If the loop falls behind, due bytes go out on
                         ' consecutive passes until the schedule is met again. The +1 keeps the
                         ' first byte from going out on a zero-tick difference.
-                        If waitCount * _wroteCount_LW + 1 <= System.DateTime.Now.Ticks - _startTicks_LW Then
+                        If CLng(waitCount) * _wroteCount_LW + 1 <= System.DateTime.Now.Ticks - _startTicks_LW Then
                             If _connected = useThread Then
                                 byte_LW(0) = _currentValue_LW
                                 _comm.WriteBinary(byte_LW)
