@@ -23,7 +23,7 @@ Public Class FileTests
         Try
             Using ui As Ui = Ui.Start(Of FormMain)(answers:={path})
                 ui.Select("comboMode" & box, 1)
-                ui.ClickMenu("menuFileOpen" & box)
+                ui.Click("menuFileOpen" & box)
                 Assert.True(ui.WaitFor(Function() ui.Find("textData" & box).Text = "065 066 013 "), ui.Text("textData" & box))
                 Assert.Equal("3", ui.Text("labelBytes" & box))
             End Using
@@ -40,7 +40,7 @@ Public Class FileTests
         Try
             Using ui As Ui = Ui.Start(Of FormMain)(answers:={path})
                 ui.Type("textData" & box, "41  1G")
-                ui.ClickMenu("menuFileSave" & box)
+                ui.Click("menuFileSave" & box)
                 Assert.True(ui.WaitForMessage("Saved " & what & " data."), String.Join("|", ui.Messages))
                 Assert.Equal("41 00 ", ui.Text("textData" & box))
             End Using
@@ -58,7 +58,7 @@ Public Class FileTests
     Public Sub CancelInAFileDialogChangesNothing(menu As String, box As String)
         Using ui As Ui = Ui.Start(Of FormMain)(answers:={""})
             ui.Type("textData" & box, "41 ")
-            ui.ClickMenu(menu)
+            ui.Click(menu)
             Assert.True(DialogDone(ui))
             Assert.Equal("41 ", ui.Text("textData" & box))
             Assert.Equal("1", ui.Text("labelBytes" & box))

@@ -10,7 +10,7 @@ Public Class HelpTests
     Public Sub ReadmeHandsTheShippedReadmeToTheShell()
         Assert.True(File.Exists(Path.Combine(Application.StartupPath, "Readme_En.txt")))
         Using ui As Ui = Ui.Start(Of FormMain)()
-            ui.ClickMenu("menuHelpReadme")
+            ui.Click("menuHelpReadme")
             Assert.True(ui.WaitForMessage("Readme file is not found."))
         End Using
     End Sub
@@ -31,9 +31,8 @@ Public Class HelpTests
             ElseIf data IsNot Nothing Then
                 IO.File.WriteAllText(file, data)
             End If
-            ' Mono's Yes/No box gives its No button the DialogResult Cancel.
-            Using ui As Ui = Ui.Start(Of FormMain)(answers:=If(expected.Contains("Do you download?"), {"Cancel"}, Nothing))
-                ui.ClickMenu("menuHelpUpdateCheck")
+            Using ui As Ui = Ui.Start(Of FormMain)(answers:=If(expected.Contains("Do you download?"), {"No"}, Nothing))
+                ui.Click("menuHelpUpdateCheck")
                 Assert.True(ui.WaitFor(Function() ui.Messages.Count = 1, 20000))
                 Dim parts As String() = expected.Split("|"c)
                 Assert.StartsWith(parts(0), ui.Messages(0))
@@ -48,7 +47,7 @@ Public Class HelpTests
     <Fact>
     Public Sub AboutShowsProductVersionCompanyCopyrightAndIcon()
         Using ui As Ui = Ui.Start(Of FormMain)()
-            ui.ClickMenu("menuHelpAbout")
+            ui.Click("menuHelpAbout")
             Assert.True(ui.WaitFor(Function() ui.Dialogs.Count = 1 AndAlso Application.OpenForms.Count = 1))
             Dim about As Form = ui.Dialogs(0)
             Dim label As Func(Of String, String) = Function(n) ui.Get(Function() about.Controls.Find(n, True)(0).Text)

@@ -1,15 +1,9 @@
-Imports System.Reflection
 Imports System.Runtime.CompilerServices
 Imports Xunit
 
-''' <summary>Steps the tests share: clicking a MainMenu item (Ui.Click knows ToolStripItems only)
-''' and connecting to a port with the lists as they stand.</summary>
+''' <summary>Steps the tests share: connecting to a port with the lists as they stand, and
+''' sending.</summary>
 Public Module Steps
-
-    <Extension>
-    Public Sub ClickMenu(ui As Ui, name As String)
-        ui.Do(Sub() DirectCast(ui.Form.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(ui.Form), MenuItem).PerformClick())
-    End Sub
 
     ''' <summary>Chooses the port (1: COM1) and checks Connect; waits until Send is enabled.</summary>
     <Extension>

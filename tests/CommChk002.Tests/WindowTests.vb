@@ -35,12 +35,12 @@ Public Class WindowTests
     <Fact>
     Public Sub ExitAndTheCloseBoxAskFirstAndCancelKeepsTheWindow()
         Using ui As Ui = Ui.Start(Of FormMain)(answers:={"Cancel", "Cancel"})
-            ui.ClickMenu("menuFileExit")
+            ui.Click("menuFileExit")
             Assert.True(ui.WaitForMessage("Do you permit of closing this software?"))
             ui.Do(Sub() ui.Form.Close())
             Assert.True(ui.WaitFor(Function() ui.Messages.Count = 2 AndAlso ui.Answers.Count = 0 AndAlso Application.OpenForms.Count = 1))
             Assert.True(ui.Get(Function() ui.Form.Visible))
-            ui.ClickMenu("menuFileExit")
+            ui.Click("menuFileExit")
             Assert.True(ui.WaitFor(Function() ui.Closed, 10000))
         End Using
     End Sub

@@ -121,8 +121,10 @@ Public NotInheritable Class Ui
                     DirectCast(target, CheckBox).Checked = Not DirectCast(target, CheckBox).Checked
                 ElseIf TypeOf target Is Button Then
                     DirectCast(target, Button).PerformClick()
-                Else
+                ElseIf TypeOf target Is ToolStripItem Then
                     DirectCast(target, ToolStripItem).PerformClick()
+                Else
+                    DirectCast(target, MenuItem).PerformClick()
                 End If
             End Sub)
     End Sub
