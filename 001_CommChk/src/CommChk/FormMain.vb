@@ -376,7 +376,7 @@ Namespace CommChk
                     ' 送信判定ロジック
                     If writeFlag Then
                         ' 積分された時間が経過していれば
-                        If incrementValue * _wroteCount_LW + 1 <= System.DateTime.Now.Ticks - _startTicks_LW Then
+                        If CLng(incrementValue) * _wroteCount_LW + 1 <= System.DateTime.Now.Ticks - _startTicks_LW Then
                             ' The nth byte becomes due once n byte times have passed since
                             ' _startTicks_LW. Example at 9600 baud: with _wroteCount_LW = 2 the
                             ' send waits for 20841 elapsed ticks. Because the schedule is
