@@ -33,7 +33,7 @@ Public Class FileTests
             Using ui As Ui = Ui.Start(Of FormMain)(answers:={path})
                 ui.Do(Sub() ui.Find(box).Text = "41  42" & vbCrLf & "0D")
                 ui.Click(menu)
-                Assert.True(ui.WaitForMessage(message), String.Join("|", ui.Messages))
+                Assert.True(Steps.Told(ui, message), String.Join("|", ui.Messages))
                 Assert.Equal("41 42 0D ", ui.Text(box))
             End Using
             Assert.Equal(New Byte() {&H41, &H42, &HD}, File.ReadAllBytes(path))

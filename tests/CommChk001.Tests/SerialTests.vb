@@ -6,9 +6,9 @@ Public Class SerialTests
     <Fact>
     Public Sub ConnectLocksTheSettingsAndDisconnectUnlocksThem()
         Using ui As Ui = Ui.Start(Of FormMain)()
-            Port.Connect(ui)
+            Steps.Connect(ui)
             Assert.Equal({False, True, True}, ui.Get(Function() New Boolean() {ui.Find("comboBaudRate").Enabled, ui.Find("checkContinuous").Enabled, DirectCast(ui.Find("checkAutoUpdateR"), CheckBox).Checked}))
-            Port.Disconnect(ui)
+            Steps.Disconnect(ui)
             Assert.Equal({True, False, False}, ui.Get(Function() New Boolean() {ui.Find("comboBaudRate").Enabled, ui.Find("checkContinuous").Enabled, DirectCast(ui.Find("checkAutoUpdateR"), CheckBox).Checked}))
         End Using
     End Sub
@@ -21,8 +21,8 @@ Public Class SerialTests
             ui.Click("checkConnect")
             Assert.False(ui.Get(Function() DirectCast(ui.Find("checkConnect"), CheckBox).Checked OrElse ui.Find("buttonWrite").Enabled))
             ui.Select("comboDataBits", 4)
-            Port.Connect(ui)
-            Port.Disconnect(ui)
+            Steps.Connect(ui)
+            Steps.Disconnect(ui)
         End Using
     End Sub
 
@@ -34,11 +34,11 @@ Public Class SerialTests
     Public Sub SendAddsTheDelimiterAndWhatComesBackShowsWithTheCounters(delimiter As Integer, received As String)
         Using ui As Ui = Ui.Start(Of FormMain)()
             ui.Select("comboDelimiter", delimiter)
-            Port.Connect(ui)
-            Port.Send(ui, "41 42 0D")
+            Steps.Connect(ui)
+            Steps.Send(ui, "41 42 0D")
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR") = received), ui.Text("textDataR"))
             Assert.Equal({"3", CStr(received.Length \ 3)}, {ui.Text("labelBytesW"), ui.Text("labelBytesR")})
-            Port.Disconnect(ui)
+            Steps.Disconnect(ui)
         End Using
     End Sub
 
@@ -49,10 +49,10 @@ Public Class SerialTests
         Using ui As Ui = Ui.Start(Of FormMain)()
             ui.Select("comboModeW", mode)
             ui.Select("comboModeR", mode)
-            Port.Connect(ui)
-            Port.Send(ui, typed)
+            Steps.Connect(ui)
+            Steps.Send(ui, typed)
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR") = received), ui.Text("textDataR"))
-            Port.Disconnect(ui)
+            Steps.Disconnect(ui)
         End Using
     End Sub
 
@@ -62,40 +62,40 @@ Public Class SerialTests
     Public Sub ReceivedLinesBreakAfterAFullLineAlsoWhenTheBytesComeInPieces(mode As Integer, perLine As Integer, firstOfSecondLine As String)
         Using ui As Ui = Ui.Start(Of FormMain)()
             ui.Select("comboModeR", mode)
-            Port.Connect(ui)
-            Port.Send(ui, "00 01 02 03 04 05 06 07 08 09")
+            Steps.Connect(ui)
+            Steps.Send(ui, "00 01 02 03 04 05 06 07 08 09")
             Assert.True(ui.WaitFor(Function() ui.Text("labelBytesR") = "10"))
-            Port.Send(ui, "0A 0B 0C 0D 0E 0F 10 11 12 13")
+            Steps.Send(ui, "0A 0B 0C 0D 0E 0F 10 11 12 13")
             Assert.True(ui.WaitFor(Function() ui.Text("labelBytesR") = "20"))
             Dim lines As String() = ui.Text("textDataR").Split({vbCrLf}, StringSplitOptions.None)
             Assert.Equal(2, lines.Length)
             Assert.Equal(perLine * If(mode = 0, 3, 4), lines(0).Length)
             Assert.StartsWith(firstOfSecondLine, lines(1))
-            Port.Disconnect(ui)
+            Steps.Disconnect(ui)
         End Using
     End Sub
 
     <Fact>
     Public Sub WithAutoUpdateOffTheReceiveBoxKeepsStillUntilUpdate()
         Using ui As Ui = Ui.Start(Of FormMain)()
-            Port.Connect(ui)
+            Steps.Connect(ui)
             ui.Click("checkAutoUpdateR")
-            Port.Send(ui, "41")
+            Steps.Send(ui, "41")
             Assert.True(ui.WaitFor(Function() ui.Text("labelBytesR") = "1"))
             Assert.Equal("", ui.Text("textDataR"))
             ui.Click("buttonUpdateR")
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR") = "41 "))
-            Port.Disconnect(ui)
+            Steps.Disconnect(ui)
         End Using
     End Sub
 
     <Fact>
     Public Sub SwitchingTheReceiveModeReshowsTheReceivedBytes()
         Using ui As Ui = Ui.Start(Of FormMain)()
-            Port.Connect(ui)
-            Port.Send(ui, "41 42")
+            Steps.Connect(ui)
+            Steps.Send(ui, "41 42")
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR") = "41 42 "))
-            Port.Disconnect(ui)
+            Steps.Disconnect(ui)
             ui.Do(Sub() ui.Find("comboModeR").Focus())
             ui.Select("comboModeR", 2)
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR") = "AB"), ui.Text("textDataR"))
@@ -132,14 +132,14 @@ Public Class SerialTests
     <Fact>
     Public Sub ClearEmptiesEachBoxAndItsCounter()
         Using ui As Ui = Ui.Start(Of FormMain)()
-            Port.Connect(ui)
-            Port.Send(ui, "41 42")
+            Steps.Connect(ui)
+            Steps.Send(ui, "41 42")
             Assert.True(ui.WaitFor(Function() ui.Text("labelBytesR") = "2"))
             ui.Click("buttonClearR")
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR") = "" AndAlso ui.Text("labelBytesR") = "0"))
             ui.Click("buttonClearW")
             Assert.True(ui.WaitFor(Function() ui.Text("textDataW") = "" AndAlso ui.Text("labelBytesW") = "0"))
-            Port.Disconnect(ui)
+            Steps.Disconnect(ui)
         End Using
     End Sub
 
@@ -147,11 +147,11 @@ Public Class SerialTests
     Public Sub WithThreadOnTheLoopRunsOnAWorkerThreadThatDisconnectEnds()
         Using ui As Ui = Ui.Start(Of FormMain)()
             ui.Select("comboThread", 1)
-            Port.Connect(ui)
+            Steps.Connect(ui)
             Dim worker As Threading.Thread = ui.Get(Function() DirectCast(GetType(FormMain).GetField("_threadBCL", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ui.Form), Threading.Thread))
-            Port.Send(ui, "41 42")
+            Steps.Send(ui, "41 42")
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR") = "41 42 "))
-            Port.Disconnect(ui)
+            Steps.Disconnect(ui)
             Assert.False(worker.IsAlive)
         End Using
     End Sub

@@ -1,8 +1,8 @@
 Imports System.Diagnostics
 Imports Xunit
 
-''' <summary>Connects and disconnects FormMain's port as a user does, for the tests here.</summary>
-Public Module Port
+''' <summary>Steps the tests here take on FormMain as a user does.</summary>
+Public Module Steps
 
     ''' <summary>Chooses the port (1 is COM1, the loopback plug) and checks Connect.</summary>
     Public Sub Connect(ui As Ui, Optional index As Integer = 1)
@@ -24,5 +24,12 @@ Public Module Port
         ui.Type("textDataW", text)
         ui.Click("buttonWrite")
     End Sub
+
+    ''' <summary>Waits for a message box that starts with the text, and until it and every other
+    ''' dialog is answered and gone: a window closed under an open dialog does not end its
+    ''' Application.Run under Mono either.</summary>
+    Public Function Told(ui As Ui, message As String, Optional milliseconds As Integer = 5000) As Boolean
+        Return ui.WaitForMessage(message, milliseconds) AndAlso ui.WaitFor(Function() Application.OpenForms.Count = 1)
+    End Function
 
 End Module
