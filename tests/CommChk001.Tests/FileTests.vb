@@ -13,7 +13,7 @@ Public Class FileTests
         Try
             File.WriteAllBytes(path, {&H41, &H42, &HD})
             Using ui As Ui = Ui.Start(Of FormMain)(answers:={path})
-                Steps.ClickToFileDialog(ui, menu)
+                ui.Click(menu)
                 Assert.True(ui.WaitFor(Function() ui.Text(box) = "41 42 0D "), ui.Text(box))
                 Assert.Equal("3", ui.Text(counter))
             End Using
@@ -32,7 +32,7 @@ Public Class FileTests
             ' The dialog's "already exists" question and the message take the default, OK.
             Using ui As Ui = Ui.Start(Of FormMain)(answers:={path})
                 ui.Do(Sub() ui.Find(box).Text = "41  42" & vbCrLf & "0D")
-                Steps.ClickToFileDialog(ui, menu)
+                ui.Click(menu)
                 Assert.True(Steps.Told(ui, message), String.Join("|", ui.Messages))
                 Assert.Equal("41 42 0D ", ui.Text(box))
             End Using
@@ -46,9 +46,9 @@ Public Class FileTests
     Public Sub CancelInTheFileDialogsChangesNothing()
         Using ui As Ui = Ui.Start(Of FormMain)(answers:={"", ""})
             ui.Type("textDataW", "41")
-            Steps.ClickToFileDialog(ui, "menuFileOpenW")
+            ui.Click("menuFileOpenW")
             Assert.True(ui.WaitFor(Function() ui.Answers.Count = 1 AndAlso Application.OpenForms.Count = 1))
-            Steps.ClickToFileDialog(ui, "menuFileSaveW")
+            ui.Click("menuFileSaveW")
             Assert.True(ui.WaitFor(Function() ui.Answers.Count = 0 AndAlso Application.OpenForms.Count = 1))
             Assert.Equal({"41 ", "1"}, {ui.Text("textDataW"), ui.Text("labelBytesW")})
             Assert.Empty(ui.Messages)

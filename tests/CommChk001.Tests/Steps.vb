@@ -34,20 +34,4 @@ Public Module Steps
         Return ui.WaitForMessage(message, milliseconds) AndAlso ui.WaitFor(Function() Application.OpenForms.Count = 1)
     End Function
 
-    ''' <summary>Clicks a menu item that opens a file dialog and holds the UI thread until the
-    ''' dialog has listed its folder. Mono lists it on a worker thread that then BeginInvokes on
-    ''' the dialog; answered within 50 ms, the dialog may be gone by then, and the worker's
-    ''' exception ends the whole test run.</summary>
-    Public Sub ClickToFileDialog(ui As Ui, menu As String)
-        ui.Click(menu)
-        ui.Do(Sub()
-                  Dim flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
-                  For Each view As Control In Application.OpenForms.Cast(Of Form)().SelectMany(Function(f) f.Controls.Cast(Of Control)()).Where(Function(c) c.GetType().Name = "MWFFileView").ToList()
-                      Dim vfs As Object = view.GetType().GetFields(flags).First(Function(f) f.FieldType.Name = "MWFVFS").GetValue(view)
-                      Dim worker As Thread = DirectCast(vfs.GetType().GetFields(flags).First(Function(f) f.FieldType Is GetType(Thread)).GetValue(vfs), Thread)
-                      worker?.Join(10000)
-                  Next
-              End Sub)
-    End Sub
-
 End Module

@@ -204,6 +204,18 @@ public sealed class Ui : IDisposable
 			}
 			else if (dialog.GetType().Name == "DialogForm")
 			{
+				// Mono lists the folder on a worker that then invokes on the dialog; answered before
+				// that, the dialog is gone and the worker's exception ends the whole run.
+				const BindingFlags flags = BindingFlags.NonPublic | BindingFlags.Instance;
+				foreach (Control view in dialog.Controls.Cast<Control>().Where(c => c.GetType().Name == "MWFFileView"))
+				{
+					object vfs = view.GetType().GetFields(flags).First(f => f.FieldType.Name == "MWFVFS").GetValue(view);
+					Thread worker = (Thread)vfs.GetType().GetFields(flags).First(f => f.FieldType == typeof(Thread)).GetValue(vfs);
+					if (worker != null)
+					{
+						worker.Join(10000);
+					}
+				}
 				if (!string.IsNullOrEmpty(answer))
 				{
 					foreach (Control c in dialog.Controls)
@@ -235,6 +247,8 @@ public sealed class Ui : IDisposable
 	{
 		if (!Closed)
 		{
+			// Under Mono, a window closed under a dialog still open leaves Application.Run waiting.
+			WaitFor(() => Application.OpenForms.Count == 1, 20000);
 			Do(() => Form.Close());
 		}
 		Assert.True(_closed.WaitOne(20000), "the window did not close");

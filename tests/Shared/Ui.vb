@@ -189,6 +189,13 @@ Public NotInheritable Class Ui
                                 End Sub
                     End If
                 Case "DialogForm"
+                    ' Mono lists the folder on a worker that then invokes on the dialog; answered
+                    ' before that, the dialog is gone and the worker's exception ends the whole run.
+                    Const flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+                    For Each view As Control In dialog.Controls.Cast(Of Control)().Where(Function(v) v.GetType().Name = "MWFFileView")
+                        Dim vfs As Object = view.GetType().GetFields(flags).First(Function(f) f.FieldType.Name = "MWFVFS").GetValue(view)
+                        DirectCast(vfs.GetType().GetFields(flags).First(Function(f) f.FieldType Is GetType(Thread)).GetValue(vfs), Thread)?.Join(10000)
+                    Next
                     If Not String.IsNullOrEmpty(reply) Then
                         For Each c As Control In dialog.Controls
                             If c.GetType() Is GetType(ComboBox) AndAlso DirectCast(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown Then
@@ -211,6 +218,8 @@ Public NotInheritable Class Ui
     ''' exception the window's handlers threw.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Closed Then
+            ' Under Mono, a window closed under a dialog still open leaves Application.Run waiting.
+            WaitFor(Function() Application.OpenForms.Count = 1, 20000)
             [Do](Sub() Form.Close())
         End If
         Assert.True(_closed.WaitOne(20000), "the window did not close")
