@@ -1577,9 +1577,9 @@ namespace CommChk
 					break;
 				case DialogResult.Cancel:
 					_immediateCloseRequested	= true;
-					// Close from inside Load. _immediateCloseRequested skips the confirmation in
-					// FormMain_Closing.
-					this.Close();
+					// Close once Load has returned (Mono fails on a Close inside Load).
+					// _immediateCloseRequested skips the confirmation in FormMain_Closing.
+					this.BeginInvoke(new MethodInvoker(this.Close));
 					break;
 				default:
 					break;
