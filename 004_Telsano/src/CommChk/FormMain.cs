@@ -1603,6 +1603,13 @@ namespace CommChk
 				}
 			}
 			
+			// Under Mono a close inside the Thread OFF loop's DoEvents loses its quit message and
+			// the program never ends: the loop is stopped and Connect's handler closes again.
+			if(_connected && _threadBCL == null) {
+				_immediateCloseRequested	= true;
+				e.Cancel	= true;
+			}
+			
 			// Unchecking runs checkConnect_CheckedChanged, which closes the port and stops the
 			// loop before the settings are saved.
 			checkConnect.Checked	= false;
@@ -2275,6 +2282,8 @@ namespace CommChk
 					} else {
 						//single thread
 						beginCommLoop();
+						// A close asked for inside the loop is done here, once its DoEvents has returned.
+						if(_immediateCloseRequested) { this.Close(); }
 					}
 				} else {
 					_connected = false;
