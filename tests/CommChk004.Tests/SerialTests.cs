@@ -230,7 +230,7 @@ public class SerialTests
 			ui.Select("comboMax", 0x41);
 			Steps.Connect(ui);
 			ui.Click("checkContinuous");
-			Assert.True(ui.WaitForMessage("The relation between the minimum value and maximum value is not right."));
+			Steps.Shown(ui, "The relation between the minimum value and maximum value is not right.");
 			Assert.False(ui.Get(() => ((CheckBox)ui.Find("checkContinuous")).Checked || !ui.Find("comboMin").Enabled));
 		}
 	}

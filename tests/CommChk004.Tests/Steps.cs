@@ -20,6 +20,14 @@ static class Steps
 		Assert.True(ui.WaitFor(() => !Environment.StackTrace.Contains("beginCommLoop")), "the loop goes on");
 	}
 
+	/// <summary>Waits for a message box and for it to be gone: while a modal dialog is open the
+	/// window is disabled, and Mono drops a close or a click that comes then.</summary>
+	public static void Shown(Ui ui, string message, int milliseconds = 5000)
+	{
+		Assert.True(ui.WaitForMessage(message, milliseconds), "no message " + message);
+		Assert.True(ui.WaitFor(() => ui.Form.Enabled), "the message stays");
+	}
+
 	public static void Send(Ui ui, string text)
 	{
 		ui.Type("textDataW", text);
