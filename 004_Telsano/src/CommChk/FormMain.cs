@@ -1577,9 +1577,9 @@ namespace CommChk
 					break;
 				case DialogResult.Cancel:
 					_immediateCloseRequested	= true;
-					// Close from inside Load. _immediateCloseRequested skips the confirmation in
-					// FormMain_Closing.
-					this.Close();
+					// Close once Load has returned (Mono fails on a Close inside Load).
+					// _immediateCloseRequested skips the confirmation in FormMain_Closing.
+					this.BeginInvoke(new MethodInvoker(this.Close));
 					break;
 				default:
 					break;
@@ -1601,6 +1601,13 @@ namespace CommChk
 					e.Cancel = true;
 					return;
 				}
+			}
+			
+			// Under Mono a close inside the Thread OFF loop's DoEvents loses its quit message and
+			// the program never ends: the loop is stopped and Connect's handler closes again.
+			if(_connected && _threadBCL == null) {
+				_immediateCloseRequested	= true;
+				e.Cancel	= true;
 			}
 			
 			// Unchecking runs checkConnect_CheckedChanged, which closes the port and stops the
@@ -2275,6 +2282,8 @@ namespace CommChk
 					} else {
 						//single thread
 						beginCommLoop();
+						// A close asked for inside the loop is done here, once its DoEvents has returned.
+						if(_immediateCloseRequested) { this.Close(); }
 					}
 				} else {
 					_connected = false;
