@@ -895,6 +895,13 @@ Namespace CommChk
                 End If
             End If
 
+            ' Under Mono a close inside the Thread OFF loop's DoEvents loses its quit message and
+            ' the program never ends: the loop is stopped and Connect's handler closes again.
+            If _connected AndAlso _threadBCL Is Nothing Then
+                _immediateCloseRequested = True
+                e.Cancel = True
+            End If
+
             ' 通信を確実に閉じる
             checkConnect.Checked = False
 
@@ -1570,6 +1577,8 @@ Namespace CommChk
                         ' a nested uncheck, processed through DoEvents, clears _connected. The
                         ' setupCommStateMonitor call at the end therefore waits until then.
                         beginCommLoop()
+                        ' A close asked for inside the loop is done here, once its DoEvents has returned.
+                        If _immediateCloseRequested Then Me.Close()
                     End If
 
                 Else

@@ -784,6 +784,13 @@ Namespace CommChk
                 End If
             End If
 
+            ' Under Mono a close inside the Thread OFF loop's DoEvents loses its quit message and
+            ' the program never ends: the loop is stopped and Connect's handler closes again.
+            If _connected AndAlso _threadBCL Is Nothing Then
+                _immediateCloseRequested = True
+                e.Cancel = True
+            End If
+
             ' Unchecking Connect runs its handler, which closes the port and ends the loop before
             ' the settings are written.
             checkConnect.Checked = False
@@ -1335,6 +1342,8 @@ Namespace CommChk
                         ' return until _connected is cleared. Disconnecting runs nested inside
                         ' DoEvents, and the lines below only run after that.
                         beginCommLoop()
+                        ' A close asked for inside the loop is done here, once its DoEvents has returned.
+                        If _immediateCloseRequested Then Me.Close()
                     End If
                 Else
                     _connected = False
