@@ -13,7 +13,7 @@ public class HelpTests
 	public void ExitAndTheCloseBoxAskAndCancelKeepsTheWindow()
 	{
 		// Then the default answer: OK.
-		using (Ui ui = Ui.Start<FormMain>(null, "Cancel", "Cancel"))
+		using (Ui ui = App.Start(null, "Cancel", "Cancel"))
 		{
 			ui.Click("menuFileExit");
 			Assert.True(ui.WaitForMessage(Confirmation));
@@ -32,7 +32,7 @@ public class HelpTests
 	[Fact]
 	public void ReadmeHandsTheShippedReadmeToTheShell()
 	{
-		using (Ui ui = Ui.Start<FormMain>())
+		using (Ui ui = App.Start())
 		{
 			Assert.True(File.Exists(Path.Combine(Application.StartupPath, "Readme_En.txt")));
 			ui.Click("menuHelpReadme");
@@ -44,7 +44,7 @@ public class HelpTests
 	[Fact]
 	public void WebsiteGoesOnQuietlyWhereTheBrowserCannotStart()
 	{
-		using (Ui ui = Ui.Start<FormMain>())
+		using (Ui ui = App.Start())
 		{
 			ui.Click("menuHelpWebsite");
 			Assert.True(ui.Get(() => ui.Form.Visible));
@@ -55,7 +55,7 @@ public class HelpTests
 	[Fact]
 	public void AboutShowsTheLightEdition()
 	{
-		using (Ui ui = Ui.Start<FormMain>())
+		using (Ui ui = App.Start())
 		{
 			ui.Click("menuHelpAbout");
 			Assert.True(ui.WaitFor(() => ui.Dialogs.Count == 1 && !ui.Dialogs[0].Visible));
