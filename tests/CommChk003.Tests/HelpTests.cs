@@ -1,5 +1,4 @@
 using System.IO;
-using System.Threading;
 using System.Windows.Forms;
 using CommChk;
 using Xunit;
@@ -12,7 +11,6 @@ public class HelpTests
 	[Fact]
 	public void ExitAndTheCloseBoxAskAndCancelKeepsTheWindow()
 	{
-		// Then the default answer: OK.
 		using (Ui ui = App.Start(null, "Cancel", "Cancel"))
 		{
 			ui.Click("menuFileExit");
@@ -20,12 +18,8 @@ public class HelpTests
 			ui.Do(() => ui.Form.Close());
 			Assert.True(ui.WaitFor(() => ui.Messages.Count == 2));
 			Assert.True(ui.Get(() => ui.Form.Visible));
-
-			ui.Click("menuFileExit");
-			// Not ui.WaitFor: its Invoke fails once the window is gone but before Run returns.
-			SpinWait.SpinUntil(() => ui.Closed, 5000);
-			Assert.True(ui.Closed);
-			Assert.Equal(new[] { Confirmation, Confirmation, Confirmation }, ui.Messages.ConvertAll(m => m.Trim()));
+			Assert.Equal(new[] { Confirmation, Confirmation }, ui.Messages.ConvertAll(m => m.Trim()));
+			// Dispose closes it once more, answers OK, and fails unless the window closes.
 		}
 	}
 
