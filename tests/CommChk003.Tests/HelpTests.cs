@@ -11,7 +11,7 @@ public class HelpTests
 	[Fact]
 	public void ExitAndTheCloseBoxAskAndCancelKeepsTheWindow()
 	{
-		using (Ui ui = App.Start(null, "Cancel", "Cancel"))
+		using (Ui ui = Ui.Start<FormMain>(null, "Cancel", "Cancel"))
 		{
 			ui.Click("menuFileExit");
 			Assert.True(ui.WaitForMessage(Confirmation));
@@ -26,7 +26,7 @@ public class HelpTests
 	[Fact]
 	public void ReadmeHandsTheShippedReadmeToTheShell()
 	{
-		using (Ui ui = App.Start())
+		using (Ui ui = Ui.Start<FormMain>())
 		{
 			Assert.True(File.Exists(Path.Combine(Application.StartupPath, "Readme_En.txt")));
 			ui.Click("menuHelpReadme");
@@ -38,7 +38,7 @@ public class HelpTests
 	[Fact]
 	public void WebsiteGoesOnQuietlyWhereTheBrowserCannotStart()
 	{
-		using (Ui ui = App.Start())
+		using (Ui ui = Ui.Start<FormMain>())
 		{
 			ui.Click("menuHelpWebsite");
 			Assert.True(ui.Get(() => ui.Form.Visible));
@@ -49,7 +49,7 @@ public class HelpTests
 	[Fact]
 	public void AboutShowsTheLightEdition()
 	{
-		using (Ui ui = App.Start())
+		using (Ui ui = Ui.Start<FormMain>())
 		{
 			ui.Click("menuHelpAbout");
 			Assert.True(ui.WaitFor(() => ui.Dialogs.Count == 1 && !ui.Dialogs[0].Visible));

@@ -50,7 +50,7 @@ public class SerialTests
 	[Fact]
 	public void ConnectsAt9600_8N1AndLocksTheSettingsUntilDisconnected()
 	{
-		using (Ui ui = App.Start())
+		using (Ui ui = Ui.Start<FormMain>())
 		{
 			// A pty takes only the speed and the stop bits; the rest stays 8N.
 			Stty("COM1", "19200 cstopb");
@@ -69,7 +69,7 @@ public class SerialTests
 	[Fact]
 	public void APortHeldByAnotherProgramUnchecksConnect()
 	{
-		using (Ui ui = App.Start())
+		using (Ui ui = Ui.Start<FormMain>())
 		{
 			AwCommLE other = Hold(2);
 			try
@@ -92,7 +92,7 @@ public class SerialTests
 	[InlineData(0, "41 42", 3, "2", "41 42 0D 0A ")]
 	public void SendWritesTheTypedBytesAndTheDelimiter(int mode, string typed, int delimiter, string count, string received)
 	{
-		using (Ui ui = App.Start())
+		using (Ui ui = Ui.Start<FormMain>())
 		{
 			ui.Select("comboModeW", mode);
 			ui.Select("comboDelimiter", delimiter);
@@ -110,7 +110,7 @@ public class SerialTests
 		AwCommLE com3 = Hold(3);
 		try
 		{
-			using (Ui ui = App.Start())
+			using (Ui ui = Ui.Start<FormMain>())
 			{
 				Connect(ui, 2);
 				ui.Type("textDataW", "41 42");
@@ -133,7 +133,7 @@ public class SerialTests
 	[InlineData(1, "000 001 002 003 004 005 006 007 008 009 000 001 \r\n002 003 004 005 006 007 008 009 ")]
 	public void ReceivedLinesBreakAfter16HexOr12DecimalAcrossPieces(int mode, string received)
 	{
-		using (Ui ui = App.Start())
+		using (Ui ui = Ui.Start<FormMain>())
 		{
 			ui.Select("comboModeR", mode);
 			Connect(ui, 1);
@@ -148,7 +148,7 @@ public class SerialTests
 	[Fact]
 	public void WithAutoUpdateOffTheReceiveBoxWaitsForUpdate()
 	{
-		using (Ui ui = App.Start())
+		using (Ui ui = Ui.Start<FormMain>())
 		{
 			Connect(ui, 1);
 			ui.Click("checkAutoUpdateR");
@@ -164,7 +164,7 @@ public class SerialTests
 	[Fact]
 	public void SwitchingABoxsModeReShowsItsBytes()
 	{
-		using (Ui ui = App.Start())
+		using (Ui ui = Ui.Start<FormMain>())
 		{
 			Connect(ui, 1);
 			Send(ui, "41 42", 2);
@@ -187,7 +187,7 @@ public class SerialTests
 	[InlineData("W", 2, "A\u00e9\u0080", "A?\u0080")]
 	public void FormatReParsesTheTextAndBadTokensBecome0(string box, int mode, string typed, string shown)
 	{
-		using (Ui ui = App.Start())
+		using (Ui ui = Ui.Start<FormMain>())
 		{
 			ui.Select("comboMode" + box, mode);
 			ui.Type("textData" + box, typed);
@@ -200,7 +200,7 @@ public class SerialTests
 	[Fact]
 	public void ClearEmptiesEachBoxAndItsCounter()
 	{
-		using (Ui ui = App.Start())
+		using (Ui ui = Ui.Start<FormMain>())
 		{
 			Connect(ui, 1);
 			Send(ui, "41", 1);

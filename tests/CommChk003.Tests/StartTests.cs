@@ -7,7 +7,7 @@ public class StartTests
 	[Fact]
 	public void OpensWithoutTheLicenceDialog()
 	{
-		using (Ui ui = App.Start())
+		using (Ui ui = Ui.Start<FormMain>())
 		{
 			Assert.Empty(ui.Dialogs);
 			Assert.True(ui.Get(() => ui.Form.Visible));
@@ -17,7 +17,7 @@ public class StartTests
 	[Fact]
 	public void ListsThePortsThatOpenAndEnablesConnectForARealPort()
 	{
-		using (Ui ui = App.Start())
+		using (Ui ui = Ui.Start<FormMain>())
 		{
 			ComboBox port = (ComboBox)ui.Find("comboPort");
 			Assert.Equal(new object[] { "----", "COM1", "COM2", "COM3" }, ui.Get(() => new object[] { port.Items[0], port.Items[1], port.Items[2], port.Items[3] }));

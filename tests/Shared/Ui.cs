@@ -60,13 +60,20 @@ public sealed class Ui : IDisposable
 			timer.Start();
 			ui.Form = new T();
 			ui.Form.Shown += (s, e) => ui._shown.Set();
+			// Mono's Run at times waits for ever for a quit message lost with the closed window,
+			// so the test goes on from FormClosed, and the thread is a background one.
+			ui.Form.FormClosed += (s, e) =>
+			{
+				timer.Dispose();
+				// The program leaves its dialogs to the finalizer, which under Mono fails when the
+				// test domain unloads.
+				ui.Dialogs.ForEach(d => d.Dispose());
+				ui._closed.Set();
+			};
 			Application.Run(ui.Form);
-			timer.Dispose();
-			// The program leaves its dialogs to the finalizer, which under Mono fails when the
-			// test domain unloads.
-			ui.Dialogs.ForEach(d => d.Dispose());
 			ui._closed.Set();
 		});
+		thread.IsBackground = true;
 		thread.SetApartmentState(ApartmentState.STA);
 		thread.Start();
 		Assert.True(WaitHandle.WaitAny(new WaitHandle[] { ui._shown, ui._closed }, 30000) != WaitHandle.WaitTimeout, "the window did not open");

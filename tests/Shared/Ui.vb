@@ -64,13 +64,20 @@ Public NotInheritable Class Ui
                 timer.Start()
                 result.Form = New T()
                 AddHandler result.Form.Shown, Sub(s, e) result._shown.Set()
+                ' Mono's Run at times waits for ever for a quit message lost with the closed
+                ' window, so the test goes on from FormClosed, and the thread is a background one.
+                AddHandler result.Form.FormClosed,
+                    Sub(s, e)
+                        timer.Dispose()
+                        ' The program leaves its dialogs to the finalizer, which under Mono fails
+                        ' when the test domain unloads.
+                        result.Dialogs.ForEach(Sub(d) d.Dispose())
+                        result._closed.Set()
+                    End Sub
                 Application.Run(result.Form)
-                timer.Dispose()
-                ' The program leaves its dialogs to the finalizer, which under Mono fails when the
-                ' test domain unloads.
-                result.Dialogs.ForEach(Sub(d) d.Dispose())
                 result._closed.Set()
             End Sub)
+        thread.IsBackground = True
         thread.SetApartmentState(ApartmentState.STA)
         thread.Start()
         Assert.True(WaitHandle.WaitAny(New WaitHandle() {result._shown, result._closed}, 30000) <> WaitHandle.WaitTimeout, "the window did not open")
