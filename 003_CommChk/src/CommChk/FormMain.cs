@@ -491,6 +491,14 @@ namespace CommChk
 				}
 			}
 
+			// Under Mono a close inside the loop's DoEvents loses its quit message and the program
+			// never ends: the loop is stopped and Connect's handler closes again.
+			if (_connected)
+			{
+				_immediateCloseRequested = true;
+				e.Cancel = true;
+			}
+
 			// Unchecking Connect ends the receive loop and closes the port before the form goes
 			// away.
 			checkConnect.Checked = false;
@@ -698,6 +706,11 @@ namespace CommChk
 
 					// This call blocks until the connection is closed.
 					beginCommLoop();
+					// A close asked for inside the loop is done here, once its DoEvents has returned.
+					if (_immediateCloseRequested)
+					{
+						this.Close();
+					}
 				}
 				else
 				{
