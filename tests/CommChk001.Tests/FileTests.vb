@@ -47,9 +47,9 @@ Public Class FileTests
         Using ui As Ui = Ui.Start(Of FormMain)(answers:={"", ""})
             ui.Type("textDataW", "41")
             ui.Click("menuFileOpenW")
-            Assert.True(ui.WaitFor(Function() ui.Answers.Count = 1 AndAlso Application.OpenForms.Count = 1))
+            Assert.True(ui.WaitFor(Function() ui.Answers.Count = 1 AndAlso ui.OnlyTheWindowOpen))
             ui.Click("menuFileSaveW")
-            Assert.True(ui.WaitFor(Function() ui.Answers.Count = 0 AndAlso Application.OpenForms.Count = 1))
+            Assert.True(ui.WaitFor(Function() ui.Answers.Count = 0 AndAlso ui.OnlyTheWindowOpen))
             Assert.Equal({"41 ", "1"}, {ui.Text("textDataW"), ui.Text("labelBytesW")})
             Assert.Empty(ui.Messages)
         End Using

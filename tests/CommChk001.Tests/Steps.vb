@@ -31,7 +31,7 @@ Public Module Steps
     ''' dialog is answered and gone: a window closed under an open dialog does not end its
     ''' Application.Run under Mono either.</summary>
     Public Function Told(ui As Ui, message As String, Optional milliseconds As Integer = 5000) As Boolean
-        Return ui.WaitForMessage(message, milliseconds) AndAlso ui.WaitFor(Function() Application.OpenForms.Count = 1)
+        Return ui.WaitForMessage(message, milliseconds) AndAlso ui.WaitFor(Function() ui.OnlyTheWindowOpen)
     End Function
 
 End Module

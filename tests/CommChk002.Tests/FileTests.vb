@@ -12,7 +12,7 @@ Public Class FileTests
 
     ''' <summary>Waits until the file dialog has been answered and closed, and its handler has run.</summary>
     Private Shared Function DialogDone(ui As Ui) As Boolean
-        Return ui.WaitFor(Function() ui.Answers.Count = 0 AndAlso Application.OpenForms.Count = 1)
+        Return ui.WaitFor(Function() ui.Answers.Count = 0 AndAlso ui.OnlyTheWindowOpen)
     End Function
 
     <Theory>

@@ -48,7 +48,7 @@ Public Class HelpTests
     Public Sub AboutShowsProductVersionCompanyCopyrightAndIcon()
         Using ui As Ui = Ui.Start(Of FormMain)()
             ui.Click("menuHelpAbout")
-            Assert.True(ui.WaitFor(Function() ui.Dialogs.Count = 1 AndAlso Application.OpenForms.Count = 1))
+            Assert.True(ui.WaitFor(Function() ui.Dialogs.Count = 1 AndAlso ui.OnlyTheWindowOpen))
             Dim about As Form = ui.Dialogs(0)
             Dim label As Func(Of String, String) = Function(n) ui.Get(Function() about.Controls.Find(n, True)(0).Text)
             Assert.Equal("CommChk", label("labelProduct"))

@@ -38,7 +38,7 @@ Public Class WindowTests
             ui.Click("menuFileExit")
             Assert.True(ui.WaitForMessage("Do you permit of closing this software?"))
             ui.Do(Sub() ui.Form.Close())
-            Assert.True(ui.WaitFor(Function() ui.Messages.Count = 2 AndAlso ui.Answers.Count = 0 AndAlso Application.OpenForms.Count = 1))
+            Assert.True(ui.WaitFor(Function() ui.Messages.Count = 2 AndAlso ui.Answers.Count = 0 AndAlso ui.OnlyTheWindowOpen))
             Assert.True(ui.Get(Function() ui.Form.Visible))
             ui.Click("menuFileExit")
             Assert.True(ui.WaitFor(Function() ui.Closed, 10000))

@@ -31,6 +31,7 @@ public sealed class Ui : IDisposable
 	readonly HashSet<Form> _answered = new HashSet<Form>();
 	readonly ManualResetEvent _shown = new ManualResetEvent(false);
 	readonly ManualResetEvent _closed = new ManualResetEvent(false);
+	Thread _thread;
 	static Ui _current;
 
 	static Ui()
@@ -73,6 +74,7 @@ public sealed class Ui : IDisposable
 			Application.Run(ui.Form);
 			ui._closed.Set();
 		});
+		ui._thread = thread;
 		thread.IsBackground = true;
 		thread.SetApartmentState(ApartmentState.STA);
 		thread.Start();
@@ -81,6 +83,16 @@ public sealed class Ui : IDisposable
 	}
 
 	public bool Closed { get { return _closed.WaitOne(0); } }
+
+	/// <summary>On the UI thread (in WaitFor or Get): no dialog of this window is open. Forms of
+	/// earlier tests' threads do not count.</summary>
+	public bool OnlyTheWindowOpen { get { return Application.OpenForms.Cast<Form>().Count(f => !f.InvokeRequired) == 1; } }
+
+	/// <summary>Whether the window's Application.Run has returned, as it must for the program to end.</summary>
+	public bool RunEnded(int milliseconds)
+	{
+		return _thread.Join(milliseconds);
+	}
 
 	public Control Find(string name)
 	{
@@ -172,7 +184,7 @@ public sealed class Ui : IDisposable
 	{
 		foreach (Form dialog in Application.OpenForms.Cast<Form>().ToList())
 		{
-			if (dialog == Form || !dialog.Visible || _answered.Contains(dialog) || !dialog.Modal)
+			if (dialog == Form || dialog.InvokeRequired || !dialog.Visible || _answered.Contains(dialog) || !dialog.Modal)
 			{
 				continue;
 			}
@@ -255,7 +267,7 @@ public sealed class Ui : IDisposable
 		if (!Closed)
 		{
 			// Under Mono, a window closed under a dialog still open leaves Application.Run waiting.
-			WaitFor(() => Application.OpenForms.Count == 1, 20000);
+			WaitFor(() => OnlyTheWindowOpen, 20000);
 			Do(() => Form.Close());
 		}
 		Assert.True(_closed.WaitOne(20000), "the window did not close");

@@ -84,6 +84,14 @@ Public NotInheritable Class Ui
         Return result
     End Function
 
+    ''' <summary>On the UI thread (in WaitFor or Get): no dialog of this window is open. Forms of
+    ''' earlier tests' threads do not count.</summary>
+    Public ReadOnly Property OnlyTheWindowOpen As Boolean
+        Get
+            Return Application.OpenForms.Cast(Of Form)().Count(Function(f) Not f.InvokeRequired) = 1
+        End Get
+    End Property
+
     Public ReadOnly Property Closed As Boolean
         Get
             Return _closed.WaitOne(0)
@@ -168,7 +176,7 @@ Public NotInheritable Class Ui
 
     Private Sub Answer()
         For Each dialog As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If dialog Is Form OrElse Not dialog.Visible OrElse _answered.Contains(dialog) OrElse Not dialog.Modal Then
+            If dialog Is Form OrElse dialog.InvokeRequired OrElse Not dialog.Visible OrElse _answered.Contains(dialog) OrElse Not dialog.Modal Then
                 Continue For
             End If
             _answered.Add(dialog)
@@ -226,7 +234,7 @@ Public NotInheritable Class Ui
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Closed Then
             ' Under Mono, a window closed under a dialog still open leaves Application.Run waiting.
-            WaitFor(Function() Application.OpenForms.Count = 1, 20000)
+            WaitFor(Function() OnlyTheWindowOpen, 20000)
             [Do](Sub() Form.Close())
         End If
         Assert.True(_closed.WaitOne(20000), "the window did not close")
