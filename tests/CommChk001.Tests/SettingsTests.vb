@@ -47,4 +47,13 @@ Public Class SettingsTests
         Assert.True(File.Exists(Ui.IniPath))
     End Sub
 
+    <Fact>
+    Public Sub ExitWhileConnectedEndsTheProgram()
+        Using ui As Ui = Ui.Start(Of FormMain)()
+            Steps.Connect(ui)
+            ui.Click("menuFileExit")
+            Assert.True(ui.RunEnded(10000))
+        End Using
+    End Sub
+
 End Class

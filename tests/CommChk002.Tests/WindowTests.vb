@@ -45,4 +45,13 @@ Public Class WindowTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ExitWhileConnectedEndsTheProgram()
+        Using ui As Ui = Ui.Start(Of FormMain)()
+            ui.Connect()
+            ui.Click("menuFileExit")
+            Assert.True(ui.RunEnded(10000))
+        End Using
+    End Sub
+
 End Class

@@ -10,6 +10,17 @@ public class HelpTests
 	static readonly string UpdateFile = Path.Combine(Ui.SiteDir, "en", "update", "00000000-0000-0000-0000-000000000000.txt");
 
 	[Fact]
+	public void ExitWhileConnectedEndsTheProgram()
+	{
+		using (Ui ui = Ui.Start<FormMain>())
+		{
+			Steps.Connect(ui);
+			ui.Click("menuFileExit");
+			Assert.True(ui.RunEnded(10000));
+		}
+	}
+
+	[Fact]
 	public void ExitAsksFirstAndCancelKeepsTheWindow()
 	{
 		using (Ui ui = Ui.Start<FormMain>())

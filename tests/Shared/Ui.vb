@@ -37,6 +37,7 @@ Public NotInheritable Class Ui
     Private ReadOnly _answered As New HashSet(Of Form)
     Private ReadOnly _shown As New ManualResetEvent(False)
     Private ReadOnly _closed As New ManualResetEvent(False)
+    Private _thread As Thread
     Private Shared _current As Ui
 
     Shared Sub New()
@@ -77,6 +78,7 @@ Public NotInheritable Class Ui
                 Application.Run(result.Form)
                 result._closed.Set()
             End Sub)
+        result._thread = thread
         thread.IsBackground = True
         thread.SetApartmentState(ApartmentState.STA)
         thread.Start()
@@ -97,6 +99,11 @@ Public NotInheritable Class Ui
             Return _closed.WaitOne(0)
         End Get
     End Property
+
+    ''' <summary>Whether the window's Application.Run has returned, as it must for the program to end.</summary>
+    Public Function RunEnded(milliseconds As Integer) As Boolean
+        Return _thread.Join(milliseconds)
+    End Function
 
     Public Function Find(name As String) As Control
         Dim found As Control() = Form.Controls.Find(name, True)
