@@ -101,6 +101,7 @@ namespace CommChk
 		private Int32 _wroteCount_LW;
 
 		private Boolean _immediateCloseRequested;
+		private Boolean _commLoopOnUiThread;
 
 		private Font _fontRegular;
 		private Font _fontBold;
@@ -914,6 +915,16 @@ namespace CommChk
 				}
 			}
 
+			// Under Mono, a close done inside the Thread OFF loop's DoEvents loses the quit
+			// message and the program never ends, so it waits until the loop has ended.
+			if (_commLoopOnUiThread)
+			{
+				_immediateCloseRequested = true;
+				e.Cancel = true;
+				this.checkConnect.Checked = false;
+				return;
+			}
+
 			// Unchecking Connect here runs the disconnect handler, which closes the port and stops
 			// the comm loop before the settings are saved.
 			this.checkConnect.Checked = false;
@@ -1567,7 +1578,15 @@ namespace CommChk
 					{
 						// With Thread OFF the loop runs inside this event handler until
 						// disconnect, relying on DoEvents to pump messages.
+						_commLoopOnUiThread = true;
 						beginCommLoop();
+						_commLoopOnUiThread = false;
+
+						// A close asked for during the loop is carried out here, after it.
+						if (_immediateCloseRequested)
+						{
+							this.Close();
+						}
 					}
 				}
 				else
