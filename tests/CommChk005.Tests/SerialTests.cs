@@ -180,4 +180,73 @@ public class SerialTests
 			Assert.Null(ui.Get(() => typeof(FormMain).GetField("_threadBCL", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(ui.Form)));
 		}
 	}
+
+	[Fact]
+	public void ContinuousSendSweepsFromMinToMax()
+	{
+		using (Ui ui = Connected())
+		{
+			ui.Select("comboMin", 0x41);
+			ui.Select("comboMax", 0x43);
+			ui.Click("checkContinuous");
+			Assert.True(ui.WaitFor(() => ui.Find("textDataR").Text.Length >= 12));
+			Assert.StartsWith("41 42 43 41 ", ui.Text("textDataR"));
+			Assert.False(ui.Get(() => ui.Find("comboMin").Enabled || ui.Find("comboCondition").Enabled));
+		}
+	}
+
+	// The loopback plug wires RTS to CTS and DTR to DSR.
+	[Theory]
+	[InlineData(1, "checkRts", true)]	// CTS-OFF
+	[InlineData(2, "checkRts", false)]	// CTS- ON
+	[InlineData(3, "checkDtr", true)]	// DSR-OFF
+	[InlineData(4, "checkDtr", false)]	// DSR- ON
+	public void ContinuousSendWaitsForItsCondition(int condition, string line, bool lineOnAtStart)
+	{
+		using (Ui ui = Ui.Start<FormMain>())
+		{
+			ui.Select("comboPort", 1);
+			ui.Select("comboCondition", condition);
+			if (lineOnAtStart)
+			{
+				ui.Click(line);
+			}
+			ui.Click("checkConnect");
+			ui.Click("checkContinuous");
+			Assert.True(ui.WaitFor(() => ((CheckBox)ui.Find("checkContinuous")).Checked));
+			Assert.False(ui.WaitFor(() => ui.Find("labelBytesR").Text != "0", 500));
+			ui.Click(line);
+			Assert.True(ui.WaitFor(() => ui.Find("labelBytesR").Text != "0"));
+		}
+	}
+
+	[Fact]
+	public void MinAboveMaxIsRefused()
+	{
+		using (Ui ui = Connected())
+		{
+			ui.Select("comboMin", 0x43);
+			ui.Select("comboMax", 0x41);
+			ui.Click("checkContinuous");
+			Assert.True(ui.WaitForMessage("The relation between the minimum value and maximum value is not right."));
+			Assert.False(ui.Get(() => ((CheckBox)ui.Find("checkContinuous")).Checked));
+			Assert.True(ui.Get(() => ui.Find("comboMin").Enabled));
+		}
+	}
+
+	[Fact]
+	public void RtsAndDtrTurnCtsAndDsrOnAndOff()
+	{
+		using (Ui ui = Connected())
+		{
+			ui.Click("checkRts");
+			Shows(ui, "labelCts", "CTS- ON");
+			ui.Click("checkDtr");
+			Shows(ui, "labelDsr", "DSR- ON");
+			ui.Click("checkRts");
+			Shows(ui, "labelCts", "CTS-OFF");
+			ui.Click("checkDtr");
+			Shows(ui, "labelDsr", "DSR-OFF");
+		}
+	}
 }
