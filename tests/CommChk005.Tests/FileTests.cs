@@ -1,0 +1,59 @@
+using System.IO;
+using CommChk;
+using Xunit;
+
+/// <summary>Job 11 (File menu), 12 (settings) and 13 (Exit).</summary>
+public class FileTests
+{
+	static readonly string DataPath = Path.Combine(Path.GetTempPath(), "commchk005-data.bin");
+
+	[Theory]
+	[InlineData("menuFileOpenW", "textDataW", "labelBytesW")]
+	[InlineData("menuFileOpenR", "textDataR", "labelBytesR")]
+	public void LoadShowsTheFileBytesAndTheirNumber(string menu, string box, string counter)
+	{
+		File.WriteAllBytes(DataPath, new byte[] { 0x41, 0x00, 0xFF });
+		using (Ui ui = Ui.Start<FormMain>())
+		{
+			ui.Answers.Enqueue(DataPath);
+			ui.Click(menu);
+			SerialTests.Shows(ui, box, "41 00 FF ");
+			Assert.Equal("3", ui.Text(counter));
+		}
+	}
+
+	[Theory]
+	[InlineData("menuFileSaveW", "textDataW", "Saved send data.")]
+	[InlineData("menuFileSaveR", "textDataR", "Saved receive data.")]
+	public void SaveFormatsAndReplacesTheFile(string menu, string box, string message)
+	{
+		File.WriteAllBytes(DataPath, new byte[] { 1, 2, 3, 4, 5 });
+		using (Ui ui = Ui.Start<FormMain>())
+		{
+			ui.Answers.Enqueue(DataPath);
+			ui.Type(box, "41  4G");
+			ui.Click(menu);
+			Assert.True(ui.WaitForMessage(message, 15000));
+			SerialTests.Shows(ui, box, "41 00 ");
+			Assert.Equal(new byte[] { 0x41, 0x00 }, File.ReadAllBytes(DataPath));
+		}
+	}
+
+	[Theory]
+	[InlineData("menuFileOpenW")]
+	[InlineData("menuFileSaveW")]
+	public void CancelInTheFileDialogChangesNothing(string menu)
+	{
+		File.Delete(DataPath);
+		using (Ui ui = Ui.Start<FormMain>())
+		{
+			ui.Answers.Enqueue("");
+			ui.Type("textDataW", "41");
+			ui.Click(menu);
+			Assert.True(ui.WaitFor(() => ui.Answers.Count == 0 && ui.Form.Enabled, 15000));
+			Assert.Equal("1", ui.Text("labelBytesW"));
+			Assert.Empty(ui.Messages.FindAll(m => m.StartsWith("Saved")));
+		}
+		Assert.False(File.Exists(DataPath));
+	}
+}
