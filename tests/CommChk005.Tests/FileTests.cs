@@ -1,4 +1,6 @@
 using System.IO;
+using System.Linq;
+using System.Windows.Forms;
 using CommChk;
 using Xunit;
 
@@ -55,5 +57,55 @@ public class FileTests
 			Assert.Empty(ui.Messages.FindAll(m => m.StartsWith("Saved")));
 		}
 		Assert.False(File.Exists(DataPath));
+	}
+
+	static readonly string[] Lists = { "comboPort", "comboBaudRate", "comboDataBits", "comboParity", "comboStopBits", "comboHandShake",
+		"comboTimeOut", "comboThread", "comboDelimiter", "comboModeW", "comboModeR", "comboMin", "comboMax", "comboCondition" };
+
+	static int[] Chosen(Ui ui)
+	{
+		return ui.Get(() => Lists.Select(n => ((ComboBox)ui.Find(n)).SelectedIndex).ToArray());
+	}
+
+	[Fact]
+	public void SettingsAreSavedOnCloseAndChosenAgainAtStart()
+	{
+		int[] chosen = { 3, 12, 3, 2, 2, 1, 5, 1, 3, 4, 3, 0x41, 0x43, 4 };
+		using (Ui ui = Ui.Start<FormMain>())
+		{
+			for (int i = 0; i < Lists.Length; i++)
+			{
+				ui.Select(Lists[i], chosen[i]);
+			}
+			Assert.True(ui.WaitFor(() => Chosen(ui).SequenceEqual(chosen)));
+		}
+		using (Ui ui = Ui.Start<FormMain>(File.ReadAllText(Ui.IniPath)))
+		{
+			Assert.Equal(chosen, Chosen(ui));
+		}
+	}
+
+	[Fact]
+	public void ABadIniValueLeavesThatListAndTheOnesAfterItAtTheirDefaults()
+	{
+		using (Ui ui = Ui.Start<FormMain>("[User]\r\nPort=2\r\nBaudRate=12\r\nDataBits=x\r\nParity=2\r\n"))
+		{
+			Assert.Equal(new[] { 2, 12, 4, 0, 0, 0, 3, 0, 0, 0, 0, 0, 255, 0 }, Chosen(ui));
+		}
+	}
+
+	[Fact]
+	public void ExitAsksAndCancelKeepsTheWindow()
+	{
+		using (Ui ui = Ui.Start<FormMain>())
+		{
+			ui.Answers.Enqueue("Cancel");
+			ui.Click("menuFileExit");
+			Assert.True(ui.WaitForMessage("Do you permit of closing this software?"));
+			Assert.True(ui.WaitFor(() => ui.Answers.Count == 0 && SerialTests.Answered()));
+			Assert.False(ui.Closed);
+			ui.Click("menuFileExit");
+			Assert.True(System.Threading.SpinWait.SpinUntil(() => ui.Closed, 20000));
+		}
 	}
 }

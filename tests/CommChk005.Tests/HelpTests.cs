@@ -50,7 +50,7 @@ public class HelpTests
 			{
 				ui.Click("menuHelpUpdateCheck");
 				Assert.True(ui.WaitForMessage(message, 15000), string.Join("|", ui.Messages));
-				Assert.True(ui.WaitFor(() => Application.OpenForms.Count == 1));
+				Assert.True(ui.WaitFor(SerialTests.Answered));
 			}
 		}
 		finally
@@ -70,7 +70,7 @@ public class HelpTests
 			{
 				ui.Click("menuHelpUpdateCheck");
 				Assert.True(ui.WaitForMessage("Can not confirm the latest release.", 15000), string.Join("|", ui.Messages));
-				Assert.True(ui.WaitFor(() => Application.OpenForms.Count == 1));
+				Assert.True(ui.WaitFor(SerialTests.Answered));
 			}
 		}
 		finally

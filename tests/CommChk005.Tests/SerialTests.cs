@@ -1,3 +1,4 @@
+using System.Linq;
 using System.Windows.Forms;
 using CommChk;
 using Xunit;
@@ -23,9 +24,15 @@ public class SerialTests
 		ui.Click("buttonWrite");
 	}
 
+	/// <summary>True once no message box is open any more.</summary>
+	public static bool Answered()
+	{
+		return !Application.OpenForms.Cast<Form>().Any(f => f.GetType().Name == "MessageBoxForm");
+	}
+
 	public static void Shows(Ui ui, string name, string text)
 	{
-		ui.WaitFor(() => ui.Find(name).Text == text);
+		ui.WaitFor(() => ui.Find(name).Text == text, 15000);
 		Assert.Equal(text, ui.Text(name));
 	}
 
