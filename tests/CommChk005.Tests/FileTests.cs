@@ -95,6 +95,19 @@ public class FileTests
 	}
 
 	[Fact]
+	public void ExitWhileConnectedEndsTheProgram()
+	{
+		using (Ui ui = Ui.Start<FormMain>())
+		{
+			ui.Select("comboPort", 1);
+			ui.Click("checkConnect");
+			Assert.True(ui.WaitFor(() => ui.Find("buttonWrite").Enabled));
+			ui.Click("menuFileExit");
+			Assert.True(ui.RunEnded(10000));
+		}
+	}
+
+	[Fact]
 	public void ExitAsksAndCancelKeepsTheWindow()
 	{
 		using (Ui ui = Ui.Start<FormMain>())

@@ -15,15 +15,14 @@ public class LicenceTests
 		}
 	}
 
-	// Under Mono the dialog then closes as on Exit instead of staying (requests-005.md); the
-	// test waits for either outcome and checks that the wrong key is refused.
 	[Fact]
-	public void AWrongKeyIsRefused()
+	public void AWrongKeyIsRefusedAndTheDialogStays()
 	{
 		using (Ui ui = Ui.Start<FormMain>(null, "WRONG-KEY"))
 		{
-			Assert.True(SpinWait.SpinUntil(() => ui.Closed || ui.Messages.Count == 2, 20000));
 			Assert.Equal("Entered license key is not right.    ", ui.Messages[0]);
+			Assert.StartsWith("Please buy the license key", ui.Messages[1]);
+			Assert.True(ui.Get(() => ui.Form.Visible));
 		}
 		Assert.DoesNotContain("LicenseKey", File.ReadAllText(Ui.IniPath));
 	}

@@ -84,9 +84,9 @@ public sealed class Ui : IDisposable
 
 	public bool Closed { get { return _closed.WaitOne(0); } }
 
-	/// <summary>On the UI thread (in WaitFor or Get): no dialog of this window is open. Forms of
+	/// <summary>On the UI thread (in WaitFor or Get): no dialog of this window is shown. Forms of
 	/// earlier tests' threads do not count.</summary>
-	public bool OnlyTheWindowOpen { get { return Application.OpenForms.Cast<Form>().Count(f => !f.InvokeRequired) == 1; } }
+	public bool OnlyTheWindowOpen { get { return Application.OpenForms.Cast<Form>().Count(f => !f.InvokeRequired && f.Visible) == 1; } }
 
 	/// <summary>Whether the window's Application.Run has returned, as it must for the program to end.</summary>
 	public bool RunEnded(int milliseconds)

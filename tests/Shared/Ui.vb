@@ -86,11 +86,11 @@ Public NotInheritable Class Ui
         Return result
     End Function
 
-    ''' <summary>On the UI thread (in WaitFor or Get): no dialog of this window is open. Forms of
+    ''' <summary>On the UI thread (in WaitFor or Get): no dialog of this window is shown. Forms of
     ''' earlier tests' threads do not count.</summary>
     Public ReadOnly Property OnlyTheWindowOpen As Boolean
         Get
-            Return Application.OpenForms.Cast(Of Form)().Count(Function(f) Not f.InvokeRequired) = 1
+            Return Application.OpenForms.Cast(Of Form)().Count(Function(f) Not f.InvokeRequired AndAlso f.Visible) = 1
         End Get
     End Property
 

@@ -101,7 +101,6 @@ namespace CommChk
 		private Int32 _wroteCount_LW;
 
 		private Boolean _immediateCloseRequested;
-		private Boolean _commLoopOnUiThread;
 
 		private Font _fontRegular;
 		private Font _fontBold;
@@ -915,14 +914,12 @@ namespace CommChk
 				}
 			}
 
-			// Under Mono, a close done inside the Thread OFF loop's DoEvents loses the quit
-			// message and the program never ends, so it waits until the loop has ended.
-			if (_commLoopOnUiThread)
+			// Under Mono a close inside the Thread OFF loop's DoEvents loses its quit message and
+			// the program never ends: the loop is stopped and Connect's handler closes again.
+			if (_connected && _threadBCL == null)
 			{
 				_immediateCloseRequested = true;
 				e.Cancel = true;
-				this.checkConnect.Checked = false;
-				return;
 			}
 
 			// Unchecking Connect here runs the disconnect handler, which closes the port and stops
@@ -1578,11 +1575,8 @@ namespace CommChk
 					{
 						// With Thread OFF the loop runs inside this event handler until
 						// disconnect, relying on DoEvents to pump messages.
-						_commLoopOnUiThread = true;
 						beginCommLoop();
-						_commLoopOnUiThread = false;
-
-						// A close asked for during the loop is carried out here, after it.
+						// A close asked for inside the loop is done here, once its DoEvents has returned.
 						if (_immediateCloseRequested)
 						{
 							this.Close();
