@@ -16,8 +16,12 @@ failed=0
 for dll in "$ROOT"/tests/*/bin/Debug/net48/*.Tests.dll; do
 	dir=$(dirname "$dll")
 	log=$(mktemp)
+	# A home of its own: Mono's file dialog keeps its last folder in ~/.mono, and one that is gone
+	# leaves the dialog, and the tests after it, stuck.
+	home=$(mktemp -d)
 	timeout 1200 xvfb-run -a -s "-screen 0 1280x1024x24" \
-		env LD_PRELOAD="$ROOT/build/stubs/libkernel32.so" mono "$dir/xunit.console.exe" "$dll" -nologo 2>&1 | tee "$log"
+		env HOME="$home" LD_PRELOAD="$ROOT/build/stubs/libkernel32.so" mono "$dir/xunit.console.exe" "$dll" -nologo 2>&1 | tee "$log"
+	rm -rf "$home"
 	summary=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+" "$log" | tail -1)
 	if [ -z "$summary" ]; then
 		echo "$(basename "$dll"): the runner ended without a summary"
