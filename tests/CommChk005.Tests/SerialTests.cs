@@ -30,7 +30,7 @@ public class SerialTests
 		return !Application.OpenForms.Cast<Form>().Any(f => f.GetType().Name == "MessageBoxForm");
 	}
 
-	public static void Shows(Ui ui, string name, string text)
+	internal static void Shows(Ui ui, string name, string text)
 	{
 		ui.WaitFor(() => ui.Find(name).Text == text, 15000);
 		Assert.Equal(text, ui.Text(name));
