@@ -58,7 +58,7 @@ Public Class FormDlgLicense
         ' The comparison is exact, so it is case-sensitive and does not trim the input. On a
         ' match, the Yes result closes the dialog; it is set here, not on the button, since Mono
         ' closes the dialog as soon as a button's result is set, before this handler runs. On a
-        ' mismatch, resetting DialogResult to None keeps the dialog open.
+        ' mismatch no result is set, so the dialog stays open.
         If textLicenseKey.Text = _licenseKey Then
             Me.DialogResult = System.Windows.Forms.DialogResult.Yes
         Else
@@ -72,7 +72,6 @@ Public Class FormDlgLicense
                         MessageBoxButtons.OK, _
                         MessageBoxIcon.Information)
 
-            Me.DialogResult = System.Windows.Forms.DialogResult.None
             textLicenseKey.Clear()
             textLicenseKey.Focus()
         End If
