@@ -10,18 +10,18 @@ Public Class LineTests
         Using ui As Ui = Ui.Start(Of FormMain)()
             ui.Select("comboMin", &H41)
             ui.Select("comboMax", &H43)
-            Steps.Connect(ui)
+            ui.Connect()
             ui.Click("checkContinuous")
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR").Length >= 21))
             Assert.StartsWith("41 42 43 41 42 43 41 ", ui.Text("textDataR"))
-            Steps.Disconnect(ui)
+            ui.Disconnect()
         End Using
     End Sub
 
     <Fact>
     Public Sub ContinuousSendGoesOnPastTwoToThe31TicksOfSchedule()
         Using ui As Ui = Ui.Start(Of FormMain)()
-            Steps.Connect(ui)
+            ui.Connect()
             ui.Click("checkContinuous")
             Assert.True(ui.WaitFor(Function() ui.Text("labelBytesR") <> "0"))
             ' Skips ahead to 250,000 bytes sent at 9600 baud (10,420 ticks each), about 260 s.
@@ -33,7 +33,7 @@ Public Class LineTests
             ui.Click("buttonClearR")
             Assert.True(ui.WaitFor(Function() ui.Text("labelBytesR") <> "0"))
             Assert.Empty(ui.Errors)
-            Steps.Disconnect(ui)
+            ui.Disconnect()
         End Using
     End Sub
 
@@ -47,12 +47,12 @@ Public Class LineTests
             ui.Select("comboCondition", condition)
             ui.Select("comboPort", 1)
             If offCondition Then ui.Click(line) ' the line is on, so an OFF condition holds back
-            Steps.Connect(ui)
+            ui.Connect()
             ui.Click("checkContinuous")
             Assert.False(ui.WaitFor(Function() ui.Text("labelBytesR") <> "0", 500))
             ui.Click(line)
             Assert.True(ui.WaitFor(Function() ui.Text("labelBytesR") <> "0"))
-            Steps.Disconnect(ui)
+            ui.Disconnect()
         End Using
     End Sub
 
@@ -61,12 +61,12 @@ Public Class LineTests
         Using ui As Ui = Ui.Start(Of FormMain)()
             ui.Select("comboMin", &H43)
             ui.Select("comboMax", &H41)
-            Steps.Connect(ui)
+            ui.Connect()
             ui.Click("checkContinuous")
             Assert.True(Steps.Told(ui, "The relation between the minimum value and maximum value is not right."))
             Assert.False(ui.Get(Function() DirectCast(ui.Find("checkContinuous"), CheckBox).Checked))
             Assert.True(ui.Get(Function() ui.Find("comboMin").Enabled))
-            Steps.Disconnect(ui)
+            ui.Disconnect()
         End Using
     End Sub
 
@@ -75,13 +75,13 @@ Public Class LineTests
     <InlineData("checkDtr", "labelDsr", "DSR")>
     Public Sub TheRtsAndDtrBoxesTurnTheCtsAndDsrMonitorOnAndOff(box As String, label As String, name As String)
         Using ui As Ui = Ui.Start(Of FormMain)()
-            Steps.Connect(ui)
+            ui.Connect()
             Assert.Equal(name & "-OFF", ui.Text(label))
             ui.Click(box)
             Assert.True(ui.WaitFor(Function() ui.Text(label) = name & "- ON"))
             ui.Click(box)
             Assert.True(ui.WaitFor(Function() ui.Text(label) = name & "-OFF"))
-            Steps.Disconnect(ui)
+            ui.Disconnect()
         End Using
     End Sub
 

@@ -6,9 +6,9 @@ Public Class SerialTests
     <Fact>
     Public Sub ConnectLocksTheSettingsAndDisconnectUnlocksThem()
         Using ui As Ui = Ui.Start(Of FormMain)()
-            Steps.Connect(ui)
+            ui.Connect()
             Assert.Equal({False, True, True}, ui.Get(Function() New Boolean() {ui.Find("comboBaudRate").Enabled, ui.Find("checkContinuous").Enabled, DirectCast(ui.Find("checkAutoUpdateR"), CheckBox).Checked}))
-            Steps.Disconnect(ui)
+            ui.Disconnect()
             Assert.Equal({True, False, False}, ui.Get(Function() New Boolean() {ui.Find("comboBaudRate").Enabled, ui.Find("checkContinuous").Enabled, DirectCast(ui.Find("checkAutoUpdateR"), CheckBox).Checked}))
         End Using
     End Sub
@@ -21,8 +21,8 @@ Public Class SerialTests
             ui.Click("checkConnect")
             Assert.False(ui.Get(Function() DirectCast(ui.Find("checkConnect"), CheckBox).Checked OrElse ui.Find("buttonWrite").Enabled))
             ui.Select("comboDataBits", 4)
-            Steps.Connect(ui)
-            Steps.Disconnect(ui)
+            ui.Connect()
+            ui.Disconnect()
         End Using
     End Sub
 
@@ -34,11 +34,11 @@ Public Class SerialTests
     Public Sub SendAddsTheDelimiterAndWhatComesBackShowsWithTheCounters(delimiter As Integer, received As String)
         Using ui As Ui = Ui.Start(Of FormMain)()
             ui.Select("comboDelimiter", delimiter)
-            Steps.Connect(ui)
+            ui.Connect()
             Steps.Send(ui, "41 42 0D")
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR") = received), ui.Text("textDataR"))
             Assert.Equal({"3", CStr(received.Length \ 3)}, {ui.Text("labelBytesW"), ui.Text("labelBytesR")})
-            Steps.Disconnect(ui)
+            ui.Disconnect()
         End Using
     End Sub
 
@@ -49,10 +49,10 @@ Public Class SerialTests
         Using ui As Ui = Ui.Start(Of FormMain)()
             ui.Select("comboModeW", mode)
             ui.Select("comboModeR", mode)
-            Steps.Connect(ui)
+            ui.Connect()
             Steps.Send(ui, typed)
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR") = received), ui.Text("textDataR"))
-            Steps.Disconnect(ui)
+            ui.Disconnect()
         End Using
     End Sub
 
@@ -62,7 +62,7 @@ Public Class SerialTests
     Public Sub ReceivedLinesBreakAfterAFullLineAlsoWhenTheBytesComeInPieces(mode As Integer, perLine As Integer, firstOfSecondLine As String)
         Using ui As Ui = Ui.Start(Of FormMain)()
             ui.Select("comboModeR", mode)
-            Steps.Connect(ui)
+            ui.Connect()
             Steps.Send(ui, "00 01 02 03 04 05 06 07 08 09")
             Assert.True(ui.WaitFor(Function() ui.Text("labelBytesR") = "10"))
             Steps.Send(ui, "0A 0B 0C 0D 0E 0F 10 11 12 13")
@@ -71,31 +71,31 @@ Public Class SerialTests
             Assert.Equal(2, lines.Length)
             Assert.Equal(perLine * If(mode = 0, 3, 4), lines(0).Length)
             Assert.StartsWith(firstOfSecondLine, lines(1))
-            Steps.Disconnect(ui)
+            ui.Disconnect()
         End Using
     End Sub
 
     <Fact>
     Public Sub WithAutoUpdateOffTheReceiveBoxKeepsStillUntilUpdate()
         Using ui As Ui = Ui.Start(Of FormMain)()
-            Steps.Connect(ui)
+            ui.Connect()
             ui.Click("checkAutoUpdateR")
             Steps.Send(ui, "41")
             Assert.True(ui.WaitFor(Function() ui.Text("labelBytesR") = "1"))
             Assert.Equal("", ui.Text("textDataR"))
             ui.Click("buttonUpdateR")
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR") = "41 "))
-            Steps.Disconnect(ui)
+            ui.Disconnect()
         End Using
     End Sub
 
     <Fact>
     Public Sub SwitchingTheReceiveModeReshowsTheReceivedBytes()
         Using ui As Ui = Ui.Start(Of FormMain)()
-            Steps.Connect(ui)
+            ui.Connect()
             Steps.Send(ui, "41 42")
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR") = "41 42 "))
-            Steps.Disconnect(ui)
+            ui.Disconnect()
             ui.Do(Sub() ui.Find("comboModeR").Focus())
             ui.Select("comboModeR", 2)
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR") = "AB"), ui.Text("textDataR"))
@@ -132,14 +132,14 @@ Public Class SerialTests
     <Fact>
     Public Sub ClearEmptiesEachBoxAndItsCounter()
         Using ui As Ui = Ui.Start(Of FormMain)()
-            Steps.Connect(ui)
+            ui.Connect()
             Steps.Send(ui, "41 42")
             Assert.True(ui.WaitFor(Function() ui.Text("labelBytesR") = "2"))
             ui.Click("buttonClearR")
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR") = "" AndAlso ui.Text("labelBytesR") = "0"))
             ui.Click("buttonClearW")
             Assert.True(ui.WaitFor(Function() ui.Text("textDataW") = "" AndAlso ui.Text("labelBytesW") = "0"))
-            Steps.Disconnect(ui)
+            ui.Disconnect()
         End Using
     End Sub
 
@@ -147,11 +147,11 @@ Public Class SerialTests
     Public Sub WithThreadOnTheLoopRunsOnAWorkerThreadThatDisconnectEnds()
         Using ui As Ui = Ui.Start(Of FormMain)()
             ui.Select("comboThread", 1)
-            Steps.Connect(ui)
+            ui.Connect()
             Dim worker As Threading.Thread = ui.Get(Function() DirectCast(GetType(FormMain).GetField("_threadBCL", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ui.Form), Threading.Thread))
             Steps.Send(ui, "41 42")
             Assert.True(ui.WaitFor(Function() ui.Text("textDataR") = "41 42 "))
-            Steps.Disconnect(ui)
+            ui.Disconnect()
             Assert.False(worker.IsAlive)
         End Using
     End Sub

@@ -50,7 +50,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub ExitWhileConnectedEndsTheProgram()
         Using ui As Ui = Ui.Start(Of FormMain)()
-            Steps.Connect(ui)
+            ui.Connect()
             ui.Click("menuFileExit")
             Assert.True(ui.RunEnded(10000))
         End Using

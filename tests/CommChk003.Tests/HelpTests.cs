@@ -28,9 +28,7 @@ public class HelpTests
 	{
 		using (Ui ui = Ui.Start<FormMain>())
 		{
-			ui.Select("comboPort", 1);
-			ui.Click("checkConnect");
-			Assert.True(ui.WaitFor(() => ui.Find("buttonWrite").Enabled));
+			ui.Connect();
 			ui.Click("menuFileExit");
 			Assert.True(ui.RunEnded(10000));
 		}

@@ -8,22 +8,6 @@ using Xunit;
 /// null-modem pair.</summary>
 public class SerialTests
 {
-	static void Connect(Ui ui, int portIndex)
-	{
-		ui.Select("comboPort", portIndex);
-		ui.Click("checkConnect");
-		Assert.True(ui.WaitFor(() => ui.Find("buttonWrite").Enabled), "not connected");
-	}
-
-	/// <summary>Unchecks Connect and waits until the loop has returned: under Mono a window closed
-	/// from inside the loop's DoEvents leaves Application.Run waiting, as DoEvents takes the
-	/// quit message.</summary>
-	static void Disconnect(Ui ui)
-	{
-		ui.Click("checkConnect");
-		Assert.True(ui.WaitFor(() => ui.Find("comboPort").Enabled && !new StackTrace().ToString().Contains("beginCommLoop")), "not disconnected");
-	}
-
 	static void Send(Ui ui, string text, int received)
 	{
 		ui.Type("textDataW", text);
@@ -54,13 +38,13 @@ public class SerialTests
 		{
 			// A pty takes only the speed and the stop bits; the rest stays 8N.
 			Stty("COM1", "19200 cstopb");
-			Connect(ui, 1);
+			ui.Connect(1);
 			Assert.Equal(new object[] { false, false, false, true }, ui.Get(() => new object[] { ui.Find("comboPort").Enabled, ui.Find("comboModeR").Enabled, ui.Find("buttonFormatR").Enabled, ((CheckBox)ui.Find("checkAutoUpdateR")).Checked }));
 			string tty = Stty("COM1", "-a");
 			Assert.Contains("speed 9600 baud", tty);
 			Assert.Contains(" -cstopb ", tty);
 
-			Disconnect(ui);
+			ui.Disconnect();
 			Assert.Equal(new object[] { true, true, false, false }, ui.Get(() => new object[] { ui.Find("comboModeR").Enabled, ui.Find("buttonFormatR").Enabled, ui.Find("buttonWrite").Enabled, ((CheckBox)ui.Find("checkAutoUpdateR")).Checked }));
 			Hold(1).ClosePort();
 		}
@@ -96,11 +80,11 @@ public class SerialTests
 		{
 			ui.Select("comboModeW", mode);
 			ui.Select("comboDelimiter", delimiter);
-			Connect(ui, 1);
+			ui.Connect(1);
 			Send(ui, typed, received.Length / 3);
 			Assert.Equal(received, ui.Text("textDataR"));
 			Assert.Equal(count, ui.Text("labelBytesW"));
-			Disconnect(ui);
+			ui.Disconnect();
 		}
 	}
 
@@ -112,14 +96,14 @@ public class SerialTests
 		{
 			using (Ui ui = Ui.Start<FormMain>())
 			{
-				Connect(ui, 2);
+				ui.Connect(2);
 				ui.Type("textDataW", "41 42");
 				ui.Click("buttonWrite");
 				Assert.True(ui.WaitFor(() => com3.ReadBufferDataSize == 2));
 				Assert.Equal(new byte[] { 0x41, 0x42 }, com3.ReadBinary());
 				com3.WriteBinary(new byte[] { 0x43 });
 				Assert.True(ui.WaitFor(() => ui.Find("textDataR").Text == "43 "));
-				Disconnect(ui);
+				ui.Disconnect();
 			}
 		}
 		finally
@@ -136,12 +120,12 @@ public class SerialTests
 		using (Ui ui = Ui.Start<FormMain>())
 		{
 			ui.Select("comboModeR", mode);
-			Connect(ui, 1);
+			ui.Connect(1);
 			Send(ui, "00 01 02 03 04 05 06 07 08 09", 10);
 			ui.Click("buttonWrite");
 			Assert.True(ui.WaitFor(() => ui.Find("labelBytesR").Text == "20"));
 			Assert.Equal(received, ui.Text("textDataR"));
-			Disconnect(ui);
+			ui.Disconnect();
 		}
 	}
 
@@ -150,14 +134,14 @@ public class SerialTests
 	{
 		using (Ui ui = Ui.Start<FormMain>())
 		{
-			Connect(ui, 1);
+			ui.Connect(1);
 			ui.Click("checkAutoUpdateR");
 			Assert.True(ui.WaitFor(() => ui.Find("buttonUpdateR").Enabled));
 			Send(ui, "41", 1);
 			Assert.Equal("", ui.Text("textDataR"));
 			ui.Click("buttonUpdateR");
 			Assert.True(ui.WaitFor(() => ui.Find("textDataR").Text == "41 "));
-			Disconnect(ui);
+			ui.Disconnect();
 		}
 	}
 
@@ -166,14 +150,14 @@ public class SerialTests
 	{
 		using (Ui ui = Ui.Start<FormMain>())
 		{
-			Connect(ui, 1);
+			ui.Connect(1);
 			Send(ui, "41 42", 2);
 			ui.Select("comboModeW", 1);
 			Assert.True(ui.WaitFor(() => ui.Find("textDataW").Text == "065 066 "));
 			ui.Select("comboModeW", 2);
 			Assert.True(ui.WaitFor(() => ui.Find("textDataW").Text == "AB"));
 
-			Disconnect(ui);
+			ui.Disconnect();
 			// A user picks the mode in the list, which focuses it first.
 			ui.Do(() => ui.Find("comboModeR").Focus());
 			ui.Select("comboModeR", 1);
@@ -202,7 +186,7 @@ public class SerialTests
 	{
 		using (Ui ui = Ui.Start<FormMain>())
 		{
-			Connect(ui, 1);
+			ui.Connect(1);
 			Send(ui, "41", 1);
 			ui.Click("buttonClearR");
 			ui.Click("buttonClearW");
@@ -212,7 +196,7 @@ public class SerialTests
 			ui.Click("buttonWrite");
 			Send(ui, "42", 1);
 			Assert.Equal("42 ", ui.Text("textDataR"));
-			Disconnect(ui);
+			ui.Disconnect();
 		}
 	}
 }

@@ -14,7 +14,7 @@ public class HelpTests
 	{
 		using (Ui ui = Ui.Start<FormMain>())
 		{
-			Steps.Connect(ui);
+			ui.Connect();
 			ui.Click("menuFileExit");
 			Assert.True(ui.RunEnded(10000));
 		}

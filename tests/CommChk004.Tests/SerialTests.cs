@@ -11,7 +11,7 @@ public class SerialTests
 	{
 		using (Ui ui = Ui.Start<FormMain>())
 		{
-			Steps.Connect(ui);
+			ui.Connect();
 			Assert.False(ui.Get(() => ui.Find("comboBaudRate").Enabled || ui.Find("comboModeR").Enabled));
 			Assert.True(ui.Get(() => ui.Find("checkContinuous").Enabled && ((CheckBox)ui.Find("checkAutoUpdateR")).Checked));
 			ui.Click("checkConnect");
@@ -46,7 +46,7 @@ public class SerialTests
 		using (Ui ui = Ui.Start<FormMain>())
 		{
 			ui.Select("comboDelimiter", delimiter);
-			Steps.Connect(ui);
+			ui.Connect();
 			Steps.Send(ui, "41 42 0D");
 			Assert.True(ui.WaitFor(() => ui.Find("textDataR").Text == received), ui.Text("textDataR"));
 			Assert.Equal(3, Steps.Count(ui, "labelBytesW"));
@@ -67,7 +67,7 @@ public class SerialTests
 		using (Ui ui = Ui.Start<FormMain>())
 		{
 			ui.Select("comboModeR", mode);
-			Steps.Connect(ui);
+			ui.Connect();
 			Steps.Send(ui, "00 01 02 03 04 05 06 07 08 09");
 			Assert.True(ui.WaitFor(() => Steps.Count(ui, "labelBytesR") == 10));
 			Steps.Send(ui, "0A 0B 0C 0D 0E 0F 10 11 12 13");
@@ -80,7 +80,7 @@ public class SerialTests
 	{
 		using (Ui ui = Ui.Start<FormMain>())
 		{
-			Steps.Connect(ui);
+			ui.Connect();
 			ui.Click("checkAutoUpdateR");
 			Steps.Send(ui, "41");
 			Assert.True(ui.WaitFor(() => Steps.Count(ui, "labelBytesR") == 1));
@@ -100,7 +100,7 @@ public class SerialTests
 		using (Ui ui = Ui.Start<FormMain>())
 		{
 			ui.Select("comboModeW", mode);
-			Steps.Connect(ui);
+			ui.Connect();
 			Steps.Send(ui, typed);
 			Assert.True(ui.WaitFor(() => ui.Find("textDataR").Text == received), ui.Text("textDataR"));
 		}
@@ -116,7 +116,7 @@ public class SerialTests
 		using (Ui ui = Ui.Start<FormMain>())
 		{
 			ui.Select("comboModeR", mode);
-			Steps.Connect(ui);
+			ui.Connect();
 			Steps.Send(ui, sent);
 			Assert.True(ui.WaitFor(() => ui.Find("textDataR").Text == shown), ui.Text("textDataR"));
 		}
@@ -157,7 +157,7 @@ public class SerialTests
 	{
 		using (Ui ui = Ui.Start<FormMain>())
 		{
-			Steps.Connect(ui);
+			ui.Connect();
 			Steps.Send(ui, "41 42");
 			Assert.True(ui.WaitFor(() => ui.Find("textDataR").Text == "41 42 "));
 			ui.Click("buttonClearW");
@@ -173,7 +173,7 @@ public class SerialTests
 		using (Ui ui = Ui.Start<FormMain>())
 		{
 			ui.Select("comboThread", 1);
-			Steps.Connect(ui);
+			ui.Connect();
 			Thread worker = ui.Get(() => (Thread)typeof(FormMain).GetField("_threadBCL", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(ui.Form));
 			Assert.True(worker.IsAlive);
 			Steps.Send(ui, "41");
@@ -190,7 +190,7 @@ public class SerialTests
 		{
 			ui.Select("comboMin", 0x41);
 			ui.Select("comboMax", 0x43);
-			Steps.Connect(ui);
+			ui.Connect();
 			ui.Click("checkContinuous");
 			Assert.True(ui.WaitFor(() => ui.Find("textDataR").Text.StartsWith("41 42 43 41 42 43 ")), ui.Text("textDataR"));
 		}
@@ -206,7 +206,7 @@ public class SerialTests
 		using (Ui ui = Ui.Start<FormMain>())
 		{
 			ui.Select("comboCondition", condition);
-			Steps.Connect(ui);
+			ui.Connect();
 			ui.Click("checkContinuous");
 			Assert.Equal(sendsWhileOff, Sends(ui));
 			ui.Click(line);
@@ -228,7 +228,7 @@ public class SerialTests
 		{
 			ui.Select("comboMin", 0x43);
 			ui.Select("comboMax", 0x41);
-			Steps.Connect(ui);
+			ui.Connect();
 			ui.Click("checkContinuous");
 			Steps.Shown(ui, "The relation between the minimum value and maximum value is not right.");
 			Assert.False(ui.Get(() => ((CheckBox)ui.Find("checkContinuous")).Checked || !ui.Find("comboMin").Enabled));
@@ -242,7 +242,7 @@ public class SerialTests
 		{
 			ui.Select("comboPort", 1);
 			ui.Click("checkRts");
-			Steps.Connect(ui);
+			ui.Connect();
 			Assert.True(ui.WaitFor(() => ui.Find("labelCts").Text == "CTS- ON" && ui.Find("labelDsr").Text == "DSR-OFF"));
 			ui.Click("checkDtr");
 			Assert.True(ui.WaitFor(() => ui.Find("labelDsr").Text == "DSR- ON"));

@@ -6,13 +6,6 @@ using Xunit;
 /// <summary>What a user does over and over in the serial tests.</summary>
 static class Steps
 {
-	public static void Connect(Ui ui, int port = 1)
-	{
-		ui.Select("comboPort", port);
-		ui.Click("checkConnect");
-		Assert.True(ui.WaitFor(() => ui.Find("buttonWrite").Enabled), "not connected");
-	}
-
 	/// <summary>Waits until the Thread OFF loop has returned: the harness's calls then no longer run
 	/// inside its DoEvents. A close or connect that lands there under Mono nests in the loop.</summary>
 	public static void LoopEnded(Ui ui)

@@ -9,12 +9,10 @@ public class SerialTests
 	static Ui Connected(int modeW = 0, int modeR = 0, int thread = 0)
 	{
 		Ui ui = Ui.Start<FormMain>();
-		ui.Select("comboPort", 1);
 		ui.Select("comboModeW", modeW);
 		ui.Select("comboModeR", modeR);
 		ui.Select("comboThread", thread);
-		ui.Click("checkConnect");
-		Assert.True(ui.WaitFor(() => ui.Find("buttonWrite").Enabled));
+		ui.Connect();
 		return ui;
 	}
 

@@ -144,6 +144,23 @@ public sealed class Ui : IDisposable
 		});
 	}
 
+	/// <summary>Chooses the port (1: COM1, the loopback plug) and checks Connect; waits until Send
+	/// is enabled.</summary>
+	public void Connect(int port = 1)
+	{
+		Select("comboPort", port);
+		Click("checkConnect");
+		Assert.True(WaitFor(() => Find("buttonWrite").Enabled), "not connected");
+	}
+
+	/// <summary>Unchecks Connect and waits until the UI thread has left the loop that Connect ran
+	/// there (Thread OFF): under Mono, a window closed inside its DoEvents leaves Run waiting.</summary>
+	public void Disconnect()
+	{
+		Click("checkConnect");
+		Assert.True(WaitFor(() => Find("comboPort").Enabled && !Environment.StackTrace.Contains("beginCommLoop")), "not disconnected");
+	}
+
 	/// <summary>Sets a text box's text and leaves it, as typing and tabbing away does.</summary>
 	public void Type(string name, string text)
 	{

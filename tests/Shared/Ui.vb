@@ -151,6 +151,21 @@ Public NotInheritable Class Ui
             End Sub)
     End Sub
 
+    ''' <summary>Chooses the port (1: COM1, the loopback plug) and checks Connect; waits until
+    ''' Send is enabled.</summary>
+    Public Sub Connect(Optional port As Integer = 1)
+        [Select]("comboPort", port)
+        Click("checkConnect")
+        Assert.True(WaitFor(Function() Find("buttonWrite").Enabled), "not connected")
+    End Sub
+
+    ''' <summary>Unchecks Connect and waits until the UI thread has left the loop that Connect ran
+    ''' there (Thread OFF): under Mono, a window closed inside its DoEvents leaves Run waiting.</summary>
+    Public Sub Disconnect()
+        Click("checkConnect")
+        Assert.True(WaitFor(Function() Find("comboPort").Enabled AndAlso Not Environment.StackTrace.Contains("beginCommLoop")), "not disconnected")
+    End Sub
+
     ''' <summary>Sets a text box's text and leaves it, as typing and tabbing away does.</summary>
     Public Sub Type(name As String, value As String)
         [Do](
