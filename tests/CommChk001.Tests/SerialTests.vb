@@ -114,8 +114,8 @@ Public Class SerialTests
     End Sub
 
     <Theory>
-    <InlineData(0, "1G 100 0A", "00 00 0A ")>
-    <InlineData(1, "256 x  10", "000 000 010 ")>
+    <InlineData(0, "1G 100" & vbLf & "0A", "00 00 0A ")>
+    <InlineData(1, "256  x" & vbLf & "10", "000 000 010 ")>
     Public Sub FormatTurnsBadTokensIntoZero(mode As Integer, typed As String, formatted As String)
         Using ui As Ui = Ui.Start(Of FormMain)()
             ui.Select("comboModeW", mode)

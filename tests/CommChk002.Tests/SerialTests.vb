@@ -123,8 +123,8 @@ Public Class SerialTests
     End Sub
 
     <Theory>
-    <InlineData("W", 0, "1G 100 0A", "00 00 0A ")>
-    <InlineData("R", 1, "256 x 7", "000 000 007 ")>
+    <InlineData("W", 0, "1G 100" & vbLf & "0A", "00 00 0A ")>
+    <InlineData("R", 1, "256 x" & vbLf & "7", "000 000 007 ")>
     Public Sub FormatTurnsBadTokensIntoZero(box As String, mode As Integer, typed As String, expected As String)
         Using ui As Ui = Ui.Start(Of FormMain)()
             ui.Select("comboMode" & box, mode)

@@ -166,8 +166,8 @@ public class SerialTests
 	}
 
 	[Theory]
-	[InlineData("W", 0, "1G 100 0A", "00 00 0A ")]
-	[InlineData("R", 1, "65 300 x", "065 000 000 ")]
+	[InlineData("W", 0, "1G 100\n0A", "00 00 0A ")]
+	[InlineData("R", 1, "65\n300 x", "065 000 000 ")]
 	[InlineData("W", 2, "A\u00e9\u0080", "A?\u0080")]
 	public void FormatReParsesTheTextAndBadTokensBecome0(string box, int mode, string typed, string shown)
 	{

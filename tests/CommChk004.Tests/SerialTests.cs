@@ -123,8 +123,8 @@ public class SerialTests
 	}
 
 	[Theory]
-	[InlineData("W", 0, "1G 100 0A", "00 00 0A ")]
-	[InlineData("R", 1, "300 x 10", "000 000 010 ")]
+	[InlineData("W", 0, "1G 100\n0A", "00 00 0A ")]
+	[InlineData("R", 1, "300 x\n10", "000 000 010 ")]
 	public void FormatTurnsBadTokensIntoZero(string box, int mode, string typed, string formatted)
 	{
 		using (Ui ui = Ui.Start<FormMain>())

@@ -144,13 +144,13 @@ public class SerialTests
 	{
 		using (Ui ui = Ui.Start<FormMain>())
 		{
-			ui.Type("textDataW", "1G 100  41\r\n42");
+			ui.Type("textDataW", "1G\n100  41\r\n42");
 			ui.Click("buttonFormatW");
 			Shows(ui, "textDataW", "00 00 41 42 ");
 			ui.Select("comboModeW", 1);
 			Shows(ui, "textDataW", "000 000 065 066 ");
 			ui.Select("comboModeR", 1);
-			ui.Type("textDataR", "x 300 65");
+			ui.Type("textDataR", "x 300\n65");
 			ui.Click("buttonFormatR");
 			Shows(ui, "textDataR", "000 000 065 ");
 			ui.Select("comboModeR", 2);

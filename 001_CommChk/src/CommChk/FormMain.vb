@@ -446,9 +446,9 @@ Namespace CommChk
                     srcText = srcText.Trim()
                     If srcText.Length = 0 Then Return Nothing
                     ' 改行をスペースに置換し、連続するスペースをまとめる
-                    srcText = srcText.Replace(vbCrLf, " ")
-                    ' Only spaces and CRLF separate tokens. A tab or a lone LF stays inside a
-                    ' token, which then fails to parse and becomes 0.
+                    srcText = srcText.Replace(vbCrLf, " ").Replace(vbLf, " ")
+                    ' Spaces and line breaks (CRLF or a lone LF) separate tokens. A tab stays inside
+                    ' a token, which then fails to parse and becomes 0.
                     Do While 0 < srcText.IndexOf("  ")
                         srcText = srcText.Replace("  ", " ")
                     Loop
@@ -474,7 +474,7 @@ Namespace CommChk
                     srcText = srcText.Trim()
                     If srcText.Length = 0 Then Return Nothing
                     ' 改行をスペースに置換し、連続するスペースをまとめる
-                    srcText = srcText.Replace(vbCrLf, " ")
+                    srcText = srcText.Replace(vbCrLf, " ").Replace(vbLf, " ")
                     ' Decimal tokens must fall in 0 to 255; anything else becomes 0 through the
                     ' Catch below.
                     Do While 0 < srcText.IndexOf("  ")

@@ -403,7 +403,7 @@ Namespace CommChk
                     End If
                     ' Line breaks become separators, and runs of spaces are collapsed so Split
                     ' yields no empty tokens. Example: "01  0A\r\nFF" gives 01 0A FF.
-                    srcText = srcText.Replace(vbCrLf, " ")
+                    srcText = srcText.Replace(vbCrLf, " ").Replace(vbLf, " ")
                     While 0 < srcText.IndexOf("  ")
                         srcText = srcText.Replace("  ", " ")
                     End While
@@ -426,7 +426,7 @@ Namespace CommChk
                     If srcText.Length = 0 Then
                         Return Nothing
                     End If
-                    srcText = srcText.Replace(vbCrLf, " ")
+                    srcText = srcText.Replace(vbCrLf, " ").Replace(vbLf, " ")
                     While 0 < srcText.IndexOf("  ")
                         srcText = srcText.Replace("  ", " ")
                     End While

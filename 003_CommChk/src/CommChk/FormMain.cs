@@ -197,7 +197,7 @@ namespace CommChk
 					{
 						return null;
 					}
-					srcText = srcText.Replace("\r\n", " ");
+					srcText = srcText.Replace("\r\n", " ").Replace("\n", " ");
 					// Double spaces are reduced to one so that Split yields no empty pieces. A
 					// piece that fails to parse, or is out of range, such as "1FF" or "300",
 					// becomes 0 rather than an error.
@@ -229,7 +229,7 @@ namespace CommChk
 					{
 						return null;
 					}
-					srcText = srcText.Replace("\r\n", " ");
+					srcText = srcText.Replace("\r\n", " ").Replace("\n", " ");
 					while (0 < srcText.IndexOf(@"  "))
 					{
 						srcText = srcText.Replace(@"  ", " ");

@@ -1221,7 +1221,7 @@ namespace CommChk
 				// Line breaks become separators, and runs of spaces are collapsed so that Split
 				// yields no empty tokens. The Trim before this means a double space can never sit
 				// at index 0.
-				srcText = srcText.Replace("\r\n", " ");
+				srcText = srcText.Replace("\r\n", " ").Replace("\n", " ");
 				while(0 < srcText.IndexOf("  ")) { srcText = srcText.Replace("  ", " "); }
 				srcText = srcText.Trim();
 				srcArray		= srcText.Split(' ');
@@ -1241,7 +1241,7 @@ namespace CommChk
 			case 1:
 				srcText = srcText.Trim();
 				if(srcText.Length == 0) { return null; }
-				srcText = srcText.Replace("\r\n", " ");
+				srcText = srcText.Replace("\r\n", " ").Replace("\n", " ");
 				while(0 < srcText.IndexOf("  ")) { srcText = srcText.Replace("  ", " "); }
 				srcArray		= srcText.Split(' ');
 				arrayLength		= getArrayLength(srcArray);

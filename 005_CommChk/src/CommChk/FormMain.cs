@@ -430,7 +430,7 @@ namespace CommChk
 					// Line breaks become separators, and runs of spaces are collapsed so Split
 					// yields no empty tokens. IndexOf is compared with 0 using "<", which holds
 					// because the text was already trimmed.
-					srcText = srcText.Replace("\r\n", " ");
+					srcText = srcText.Replace("\r\n", " ").Replace("\n", " ");
 
 					while (0 < srcText.IndexOf("  "))
 					{
@@ -469,7 +469,7 @@ namespace CommChk
 						return null;
 					}
 
-					srcText = srcText.Replace("\r\n", " ");
+					srcText = srcText.Replace("\r\n", " ").Replace("\n", " ");
 
 					while (0 < srcText.IndexOf("  "))
 					{
