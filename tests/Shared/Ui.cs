@@ -103,7 +103,16 @@ public sealed class Ui : IDisposable
 
 	public T Get<T>(Func<T> read)
 	{
-		return (T)Form.Invoke(read);
+		try
+		{
+			return (T)Form.Invoke(read);
+		}
+		catch (InvalidOperationException) when (Closed)
+		{
+			// The window closed after the caller looked, and took its handle with it: the read runs
+			// here, as WaitFor's last check does.
+			return read();
+		}
 	}
 
 	public string Text(string name)
@@ -111,11 +120,18 @@ public sealed class Ui : IDisposable
 		return Get(() => Find(name).Text);
 	}
 
-	/// <summary>Queues the action on the UI thread and returns at once, since it may open a
-	/// dialog or run the program's loop.</summary>
+	/// <summary>Queues the action on the UI thread and returns once it has begun, not ended, since
+	/// it may open a dialog or run the program's loop. Mono can run actions queued from another
+	/// thread out of order, so the next one is queued only after this one has begun.</summary>
 	public void Do(Action action)
 	{
-		Form.BeginInvoke(action);
+		var begun = new ManualResetEvent(false);
+		Form.BeginInvoke((Action)(() =>
+		{
+			begun.Set();
+			action();
+		}));
+		Assert.True(begun.WaitOne(20000), "the window did not take the action");
 	}
 
 	/// <summary>Clicks a button, checkbox or menu item, the last found by its field name.</summary>
@@ -210,7 +226,10 @@ public sealed class Ui : IDisposable
 			Action click = null;
 			if (dialog.GetType().Name == "MessageBoxForm")
 			{
-				Messages.Add((string)dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(dialog));
+				// A message counts once its box is gone and the program has the answer, so that the
+				// test's next step cannot run inside the box's modal loop.
+				string message = (string)dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(dialog);
+				dialog.HandleDestroyed += (s, e) => Messages.Add(message);
 				foreach (Control c in dialog.Controls)
 				{
 					Button b = c as Button;

@@ -112,17 +112,30 @@ Public NotInheritable Class Ui
     End Function
 
     Public Function [Get](Of T)(read As Func(Of T)) As T
-        Return CType(Form.Invoke(read), T)
+        Try
+            Return CType(Form.Invoke(read), T)
+        Catch ex As InvalidOperationException When Closed
+            ' The window closed after the caller looked, and took its handle with it: the read runs
+            ' here, as WaitFor's last check does.
+            Return read()
+        End Try
     End Function
 
     Public Function Text(name As String) As String
         Return [Get](Function() Find(name).Text)
     End Function
 
-    ''' <summary>Queues the action on the UI thread and returns at once, since it may open a
-    ''' dialog or run the program's loop.</summary>
+    ''' <summary>Queues the action on the UI thread and returns once it has begun, not ended, since
+    ''' it may open a dialog or run the program's loop. Mono can run actions queued from another
+    ''' thread out of order, so the next one is queued only after this one has begun.</summary>
     Public Sub [Do](action As Action)
-        Form.BeginInvoke(action)
+        Dim begun As New ManualResetEvent(False)
+        Form.BeginInvoke(New Action(
+            Sub()
+                begun.Set()
+                action()
+            End Sub))
+        Assert.True(begun.WaitOne(20000), "the window did not take the action")
     End Sub
 
     ''' <summary>Clicks a button, checkbox or menu item, the last found by its field name.</summary>
@@ -206,7 +219,10 @@ Public NotInheritable Class Ui
             Dim click As Action = Nothing
             Select Case dialog.GetType().Name
                 Case "MessageBoxForm"
-                    Messages.Add(CStr(dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog)))
+                    ' A message counts once its box is gone and the program has the answer, so that the
+                    ' test's next step cannot run inside the box's modal loop.
+                    Dim message As String = CStr(dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog))
+                    AddHandler dialog.HandleDestroyed, Sub() Messages.Add(message)
                     For Each c As Control In dialog.Controls
                         Dim b As Button = TryCast(c, Button)
                         If b IsNot Nothing AndAlso (b.Text = reply OrElse (reply Is Nothing AndAlso click Is Nothing)) Then
