@@ -16,12 +16,18 @@ failed=0
 for dll in "$ROOT"/tests/*/bin/Debug/net48/*.Tests.dll; do
 	dir=$(dirname "$dll")
 	log=$(mktemp)
-	# A home of its own: Mono's file dialog keeps its last folder in ~/.mono, and one that is gone
-	# leaves the dialog, and the tests after it, stuck.
-	home=$(mktemp -d)
-	timeout 1200 xvfb-run -a -s "-screen 0 1280x1024x24" \
-		env HOME="$home" LD_PRELOAD="$ROOT/build/stubs/libkernel32.so" mono "$dir/xunit.console.exe" "$dll" -nologo 2>&1 | tee "$log"
-	rm -rf "$home"
+	# A runner that ends without a summary was ended by Mono itself (now and then a native crash in
+	# its X11 layer): that suite runs once more. A failed test is never run again.
+	for attempt in 1 2; do
+		# A home of its own: Mono's file dialog keeps its last folder in ~/.mono, and one that is
+		# gone leaves the dialog, and the tests after it, stuck.
+		home=$(mktemp -d)
+		cp -r "$ROOT/stubs/update-server/." "$COMMCHK_SITE_DIR"   # as shipped, whatever a crash left
+		timeout 600 xvfb-run -a -s "-screen 0 1280x1024x24" \
+			env HOME="$home" LD_PRELOAD="$ROOT/build/stubs/libkernel32.so" mono "$dir/xunit.console.exe" "$dll" -nologo 2>&1 | tee "$log"
+		rm -rf "$home"
+		grep -qE "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+" "$log" && break
+	done
 	summary=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+" "$log" | tail -1)
 	if [ -z "$summary" ]; then
 		echo "$(basename "$dll"): the runner ended without a summary"

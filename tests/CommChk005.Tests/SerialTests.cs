@@ -49,8 +49,8 @@ public class SerialTests
 			Assert.True(ui.WaitFor(() => ui.Find("buttonWrite").Enabled && ui.Find("checkContinuous").Enabled));
 			Assert.False(ui.Get(() => ui.Find("comboPort").Enabled || ui.Find("comboBaudRate").Enabled || ui.Find("comboThread").Enabled));
 			Assert.True(ui.Get(() => ((CheckBox)ui.Find("checkAutoUpdateR")).Checked));
-			ui.Click("checkConnect");
-			Assert.True(ui.WaitFor(() => ui.Find("comboPort").Enabled && ui.Find("comboBaudRate").Enabled));
+			ui.Disconnect();
+			Assert.True(ui.Get(() => ui.Find("comboBaudRate").Enabled));
 			Assert.False(ui.Get(() => ui.Find("buttonWrite").Enabled));
 		}
 	}

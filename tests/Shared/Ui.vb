@@ -276,6 +276,9 @@ Public NotInheritable Class Ui
             [Do](Sub() Form.Close())
         End If
         Assert.True(_closed.WaitOne(20000), "the window did not close")
+        ' A thread left running its loop would share Mono's X connection and input method with the
+        ' next test's window, and that at times crashes mono.
+        Assert.True(RunEnded(10000), "the window's thread did not end")
         Assert.Empty(Errors)
     End Sub
 
