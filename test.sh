@@ -26,9 +26,9 @@ for dll in "$ROOT"/tests/*/bin/Debug/net48/*.Tests.dll; do
 		timeout 600 xvfb-run -a -s "-screen 0 1280x1024x24" \
 			env HOME="$home" LD_PRELOAD="$ROOT/build/stubs/libkernel32.so" mono "$dir/xunit.console.exe" "$dll" -nologo 2>&1 | tee "$log"
 		rm -rf "$home"
-		grep -qE "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+" "$log" && break
+		summary=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+" "$log" | tail -1)
+		[ -n "$summary" ] && break
 	done
-	summary=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+" "$log" | tail -1)
 	if [ -z "$summary" ]; then
 		echo "$(basename "$dll"): the runner ended without a summary"
 		failed=$((failed + 1))
