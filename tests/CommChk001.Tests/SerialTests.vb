@@ -156,4 +156,18 @@ Public Class SerialTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub WithThreadOnEverySendPressedWhileTheLoopWritesGoesOut()
+        Using ui As Ui = Ui.Start(Of FormMain)()
+            ui.Select("comboThread", 1)
+            ui.Connect()
+            ui.Type("textDataW", "41")
+            For i As Integer = 1 To 300
+                ui.Click("buttonWrite")
+            Next
+            Assert.True(ui.WaitFor(Function() ui.Find("labelBytesR").Text = "300", 15000), ui.Text("labelBytesR"))
+            ui.Disconnect()
+        End Using
+    End Sub
+
 End Class

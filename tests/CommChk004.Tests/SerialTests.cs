@@ -184,6 +184,23 @@ public class SerialTests
 	}
 
 	[Fact]
+	public void ThreadOnSendsEveryPressMadeWhileTheLoopWrites()
+	{
+		using (Ui ui = Ui.Start<FormMain>())
+		{
+			ui.Select("comboThread", 1);
+			ui.Connect();
+			ui.Type("textDataW", "41");
+			for (int i = 0; i < 300; i++)
+			{
+				ui.Click("buttonWrite");
+			}
+			Assert.True(ui.WaitFor(() => ui.Find("labelBytesR").Text == "300", 15000), ui.Text("labelBytesR"));
+			ui.Disconnect();
+		}
+	}
+
+	[Fact]
 	public void ContinuousSendSweepsMinToMax()
 	{
 		using (Ui ui = Ui.Start<FormMain>())

@@ -187,6 +187,21 @@ public class SerialTests
 	}
 
 	[Fact]
+	public void ThreadOnSendsEveryPressMadeWhileTheLoopWrites()
+	{
+		using (Ui ui = Connected(thread: 1))
+		{
+			ui.Type("textDataW", "41");
+			for (int i = 0; i < 300; i++)
+			{
+				ui.Click("buttonWrite");
+			}
+			Shows(ui, "labelBytesR", "300");
+			ui.Disconnect();
+		}
+	}
+
+	[Fact]
 	public void ContinuousSendSweepsFromMinToMax()
 	{
 		using (Ui ui = Connected())

@@ -18,6 +18,10 @@ Public Class FormDlgAbout
         ByVal uFlags As Integer) _
         As IntPtr
     End Function
+    ' Releases an icon handle that SHGetFileInfo returned.
+    <DllImport("user32.dll", EntryPoint:="DestroyIcon")> _
+    Private Shared Function apiDestroyIcon(ByVal hIcon As IntPtr) As Integer
+    End Function
     Private Structure SHFILEINFO
         Public hIcon As IntPtr
         ' : icon
@@ -102,8 +106,11 @@ Public Class FormDlgAbout
         ' SHGetFileInfo returns zero when it fails. In that case the stock application icon is
         ' used, so the picture box always gets an image.
         If Not (ret).Equals(IntPtr.Zero) Then
-            img = System.Drawing.Icon.FromHandle( _
-                                    shfi.hIcon).ToBitmap
+            ' The bitmap is a copy, so the icon and the shell's handle are released at once.
+            Dim appIcon As Icon = System.Drawing.Icon.FromHandle(shfi.hIcon)
+            img = appIcon.ToBitmap
+            appIcon.Dispose()
+            apiDestroyIcon(shfi.hIcon)
         Else
             img = _
                 System.Drawing.SystemIcons.Application.ToBitmap

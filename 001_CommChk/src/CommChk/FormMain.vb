@@ -102,10 +102,11 @@ Namespace CommChk
         Private _textChanged_W As Boolean = False                               ' テキストボックスXの文字列が変更されているか
         Private _textChanged_R As Boolean = False                               ' テキストボックスYの文字列が変更されているか
         ''' <summary>
-        ''' Hand-off to the loop, which sends the whole array in one write and then sets it to
-        ''' Nothing.
+        ''' Hand-off to the loop, which takes the whole array and sets it to Nothing under
+        ''' _lockWaiting_W, then sends it in one write. Send appends under the same lock.
         ''' </summary>
         Private _bytesWaiting_W() As Byte                                       ' 送信待ちのデータ
+        Private ReadOnly _lockWaiting_W As New Object
         Private _autoUpdateEnabled_R As Boolean = False                         ' 自動更新フラグ
         ' 任意信号送信用
         Private _enabled_LW As Boolean = False                                  ' 無限送信中フラグ
@@ -300,6 +301,7 @@ Namespace CommChk
             Dim writeFlag As Boolean
             Dim readData() As Byte
             Dim readDataText As String
+            Dim waitingData() As Byte
 
             ' 1バイトあたりの送信間隔（Ticks）を算出
             incrementValue = CType(10000000 / _comm.BaudRate, Integer) * 10
@@ -312,10 +314,14 @@ Namespace CommChk
 
                 ' 書込待ちデータが存在する場合
                 If _bytesWaiting_W IsNot Nothing Then
+                    ' The data is taken and cleared at once, so a Send on the UI thread (Thread ON)
+                    ' appends either before the take or to a new array, never to one already sent.
+                    SyncLock _lockWaiting_W
+                        waitingData = _bytesWaiting_W
+                        _bytesWaiting_W = Nothing
+                    End SyncLock
                     ' データを送信する
-                    _comm.WriteBinary(_bytesWaiting_W)
-                    ' 送信済みのデータをクリアする
-                    _bytesWaiting_W = Nothing
+                    _comm.WriteBinary(waitingData)
                 Else
                     ' CPUに時間を渡す
                     Thread.Sleep(1)
@@ -831,7 +837,10 @@ Namespace CommChk
                 ' keep their defaults. These assignments fire the SelectedIndexChanged handlers
                 ' before the conversion tables exist. This works only because the data arrays are
                 ' still Nothing, so convertToText returns before reading a table.
-                comboPort.SelectedIndex = Int32.Parse(_ini.GetValue(ini.User, ini.Port, "0"))
+                ' A saved port beyond this start's list, such as a removed adapter, leaves "----"
+                ' selected, so the settings after it are still restored.
+                Dim portIndex As Integer = Int32.Parse(_ini.GetValue(ini.User, ini.Port, "0"))
+                If portIndex < comboPort.Items.Count Then comboPort.SelectedIndex = portIndex
                 comboBaudRate.SelectedIndex = Int32.Parse(_ini.GetValue(ini.User, ini.BaudRate, "10"))
                 comboDataBits.SelectedIndex = Int32.Parse(_ini.GetValue(ini.User, ini.DataBits, "4"))
                 comboParity.SelectedIndex = Int32.Parse(_ini.GetValue(ini.User, ini.Parity, "0"))
@@ -942,7 +951,15 @@ Namespace CommChk
             If fileName <> "" Then
                 Cursor.Current = Cursors.WaitCursor
                 ' ファイルストリームを生成
-                dataStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                ' A file that cannot be opened, for example because it is locked, only shows a
+                ' message.
+                Try
+                    dataStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                Catch
+                    MessageBox.Show("Cannot load this file.    ", "Confirmation", _
+                        MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Return
+                End Try
                 ' The whole file is read into one array sized from the stream length cast to
                 ' Integer. An empty file gives a zero-length array, which is shown as "".
                 binReader = New BinaryReader(dataStream)
@@ -988,7 +1005,15 @@ Namespace CommChk
             If fileName <> "" Then
                 Cursor.Current = Cursors.WaitCursor
                 ' ファイルストリームを生成
-                dataStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                ' A file that cannot be opened, for example because it is locked, only shows a
+                ' message.
+                Try
+                    dataStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                Catch
+                    MessageBox.Show("Cannot load this file.    ", "Confirmation", _
+                        MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Return
+                End Try
                 binReader = New BinaryReader(dataStream)
                 ' メモリーを確保
                 ReDim fileData(CType(dataStream.Length, Integer) - 1)
@@ -1043,20 +1068,20 @@ Namespace CommChk
             If fileName <> "" Then
                 Cursor.Current = Cursors.WaitCursor
                 ' ファイルストリームを生成
-                If System.IO.File.Exists(fileName) Then
-                    ' FileMode.Create truncates the existing file. A file that cannot be opened,
-                    ' for example because it is locked or read-only, only shows a message.
-                    Try
+                ' FileMode.Create truncates the existing file. A file that cannot be opened or
+                ' created, for example because it is locked or read-only, only shows a message.
+                Try
+                    If System.IO.File.Exists(fileName) Then
                         dataStream = New FileStream(fileName, FileMode.Create, FileAccess.Write)
-                    Catch
-                        alertMessage = "Cannot save as this filename.    "
-                        MessageBox.Show(alertMessage, "Confirmation", _
-                            MessageBoxButtons.OK, MessageBoxIcon.Information)
-                        Return
-                    End Try
-                Else
-                    dataStream = New FileStream(fileName, FileMode.CreateNew, FileAccess.Write)
-                End If
+                    Else
+                        dataStream = New FileStream(fileName, FileMode.CreateNew, FileAccess.Write)
+                    End If
+                Catch
+                    alertMessage = "Cannot save as this filename.    "
+                    MessageBox.Show(alertMessage, "Confirmation", _
+                        MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Return
+                End Try
                 binWriter = New BinaryWriter(dataStream)
                 ' ファイルに書き込む
                 If _bytesMain_W IsNot Nothing Then
@@ -1104,18 +1129,18 @@ Namespace CommChk
             If fileName <> "" Then
                 Cursor.Current = Cursors.WaitCursor
                 ' ファイルストリームを生成
-                If System.IO.File.Exists(fileName) Then
-                    Try
+                Try
+                    If System.IO.File.Exists(fileName) Then
                         dataStream = New FileStream(fileName, FileMode.Create, FileAccess.Write)
-                    Catch
-                        alertMessage = "Cannot save as this filename.    "
-                        MessageBox.Show(alertMessage, "Confirmation", _
-                            MessageBoxButtons.OK, MessageBoxIcon.Information)
-                        Return
-                    End Try
-                Else
-                    dataStream = New FileStream(fileName, FileMode.CreateNew, FileAccess.Write)
-                End If
+                    Else
+                        dataStream = New FileStream(fileName, FileMode.CreateNew, FileAccess.Write)
+                    End If
+                Catch
+                    alertMessage = "Cannot save as this filename.    "
+                    MessageBox.Show(alertMessage, "Confirmation", _
+                        MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Return
+                End Try
                 binWriter = New BinaryWriter(dataStream)
                 ' ファイルに書き込む
                 If _bytesMain_R IsNot Nothing Then
@@ -1172,18 +1197,18 @@ Namespace CommChk
             Try
                 Dim httpRequest As HttpWebRequest = CType(WebRequest.Create(webFileName), HttpWebRequest)
                 Dim httpResponse As HttpWebResponse = CType(httpRequest.GetResponse(), HttpWebResponse)
-                Dim st As System.IO.Stream = httpResponse.GetResponseStream()
-                Dim fs As New System.IO.FileStream( _
-                    localFileName, System.IO.FileMode.Create, System.IO.FileAccess.Write)
                 Dim c As Integer
-                Do While True
-                    c = st.ReadByte()
-                    If c = -1 Then Exit Do
-                    fs.WriteByte(System.Convert.ToByte(c))
-                Loop
-
-                fs.Close()
-                st.Close()
+                ' Using closes the response and the file also when the download fails, so the
+                ' file can be deleted below.
+                Using st As System.IO.Stream = httpResponse.GetResponseStream(), _
+                        fs As New System.IO.FileStream( _
+                            localFileName, System.IO.FileMode.Create, System.IO.FileAccess.Write)
+                    Do While True
+                        c = st.ReadByte()
+                        If c = -1 Then Exit Do
+                        fs.WriteByte(System.Convert.ToByte(c))
+                    Loop
+                End Using
 
                 ' The downloaded file is read as an ini file with its values in the "Data"
                 ' section.
@@ -1398,17 +1423,19 @@ Namespace CommChk
             End Select
 
             ' 送信対象バッファーの被チェック・送信対象サイズの変更
-            If _bytesWaiting_W Is Nothing Then
-                ' 存在しない場合は、バイト配列けのバッファーを用意する
-                _bytesWaiting_W = writeData
-            Else
-                ' 存在する場合は、既存バッファー＋既存バッファー長の部分に新しいバッファーを加える
-                writeData_buff = getArrayLength(_bytesWaiting_W)
-                ' If the loop has not yet sent the previous press, the new bytes are appended
-                ' behind it, so presses are never dropped or reordered.
-                _bytesWaiting_W = getNewLengthArray(_bytesWaiting_W, writeData_buff + getArrayLength(writeData))
-                writeData.CopyTo(_bytesWaiting_W, writeData_buff)
-            End If
+            SyncLock _lockWaiting_W
+                If _bytesWaiting_W Is Nothing Then
+                    ' 存在しない場合は、バイト配列けのバッファーを用意する
+                    _bytesWaiting_W = writeData
+                Else
+                    ' 存在する場合は、既存バッファー＋既存バッファー長の部分に新しいバッファーを加える
+                    writeData_buff = getArrayLength(_bytesWaiting_W)
+                    ' If the loop has not yet taken the previous press, the new bytes are appended
+                    ' behind it, so presses are never dropped or reordered.
+                    _bytesWaiting_W = getNewLengthArray(_bytesWaiting_W, writeData_buff + getArrayLength(writeData))
+                    writeData.CopyTo(_bytesWaiting_W, writeData_buff)
+                End If
+            End SyncLock
         End Sub
 
         Private Sub buttonUpdateR_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonUpdateR.Click

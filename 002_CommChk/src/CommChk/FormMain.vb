@@ -102,9 +102,11 @@ Namespace CommChk
         Private _textChanged_R As Boolean = False
 
         ''' <summary>
-        ''' This holds bytes waiting for the loop to write. Nothing means nothing is queued.
+        ''' This holds bytes waiting for the loop to write. Nothing means nothing is queued. The
+        ''' loop's take and Write's append run under _lockWaiting_W.
         ''' </summary>
         Private _bytesWaiting_W() As Byte
+        Private ReadOnly _lockWaiting_W As New Object
 
         Private _autoUpdateEnabled_R As Boolean = False
 
@@ -276,6 +278,7 @@ Namespace CommChk
             Const useThread As Boolean = True
 
             Dim byte_LW() As Byte = New Byte(0) {}
+            Dim waitingBytes() As Byte
 
             Dim waitCount As Integer
 
@@ -291,11 +294,15 @@ Namespace CommChk
                 ' is why it is tested again before reading and writing.
                 System.Windows.Forms.Application.DoEvents()
 
-                ' The whole pending block is written and the queue cleared. The loop sleeps only
+                ' The whole pending block is taken and the queue cleared at once, then written, so
+                ' a Write clicked meanwhile (Thread ON) queues a new block. The loop sleeps only
                 ' when there was nothing to send, so sending is not delayed.
                 If _bytesWaiting_W IsNot Nothing Then
-                    _comm.WriteBinary(_bytesWaiting_W)
-                    _bytesWaiting_W = Nothing
+                    SyncLock _lockWaiting_W
+                        waitingBytes = _bytesWaiting_W
+                        _bytesWaiting_W = Nothing
+                    End SyncLock
+                    _comm.WriteBinary(waitingBytes)
                 Else
                     System.Threading.Thread.Sleep(1)
                 End If
@@ -727,7 +734,10 @@ Namespace CommChk
                 ' not change. The first bad or out-of-range value throws and skips all later
                 ' restores, which keep their setupControls defaults. A saved mode 3 or 4 fails
                 ' when the edition lists only three modes.
-                comboPort.SelectedIndex = Integer.Parse(_ini.GetValue(ini.User, ini.Port, "0"))
+                ' A saved port beyond this start's list, such as a removed adapter, leaves "----"
+                ' selected, so the settings after it are still restored.
+                Dim portIndex As Integer = Integer.Parse(_ini.GetValue(ini.User, ini.Port, "0"))
+                If portIndex < comboPort.Items.Count Then comboPort.SelectedIndex = portIndex
                 comboBaudRate.SelectedIndex = Integer.Parse(_ini.GetValue(ini.User, ini.BaudRate, "10"))
                 comboDataBits.SelectedIndex = Integer.Parse(_ini.GetValue(ini.User, ini.DataBits, "4"))
                 comboParity.SelectedIndex = Integer.Parse(_ini.GetValue(ini.User, ini.Parity, "0"))
@@ -833,7 +843,14 @@ Namespace CommChk
 
                 ' The whole file is read into memory. Its length must fit in an Integer.
                 Dim br As BinaryReader
-                Dim fs As New FileStream(filename, FileMode.Open, FileAccess.Read)
+                Dim fs As FileStream
+                ' A file that cannot be opened, for example because it is locked, shows a message.
+                Try
+                    fs = New FileStream(filename, FileMode.Open, FileAccess.Read)
+                Catch
+                    MessageBox.Show("Cannot load this file.    ", "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End Try
                 br = New BinaryReader(fs)
 
                 'データ読み込み 
@@ -869,7 +886,14 @@ Namespace CommChk
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
                 Dim br As BinaryReader
-                Dim fs As New FileStream(filename, FileMode.Open, FileAccess.Read)
+                Dim fs As FileStream
+                ' A file that cannot be opened, for example because it is locked, shows a message.
+                Try
+                    fs = New FileStream(filename, FileMode.Open, FileAccess.Read)
+                Catch
+                    MessageBox.Show("Cannot load this file.    ", "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End Try
                 br = New BinaryReader(fs)
 
                 'データ読み込み 
@@ -915,19 +939,19 @@ Namespace CommChk
 
                 Dim msg As String
                 Dim fs As FileStream
-                ' An existing file is truncated and rewritten. Failure to open it shows a message
-                ' and saves nothing.
-                If File.Exists(filename) Then
-                    Try
+                ' An existing file is truncated and rewritten. Failure to open or create it shows a
+                ' message and saves nothing.
+                Try
+                    If File.Exists(filename) Then
                         fs = New FileStream(filename, FileMode.Create, FileAccess.Write)
-                    Catch
-                        msg = "Cannot save as this filename.    "
-                        MessageBox.Show(msg, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                        Exit Sub
-                    End Try
-                Else
-                    fs = New FileStream(filename, FileMode.CreateNew, FileAccess.Write)
-                End If
+                    Else
+                        fs = New FileStream(filename, FileMode.CreateNew, FileAccess.Write)
+                    End If
+                Catch
+                    msg = "Cannot save as this filename.    "
+                    MessageBox.Show(msg, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End Try
 
                 Dim bw As BinaryWriter = New BinaryWriter(fs)
                 ' With no data, an empty file is still created.
@@ -967,17 +991,17 @@ Namespace CommChk
 
                 Dim msg As String
                 Dim fs As FileStream
-                If File.Exists(filename) Then
-                    Try
+                Try
+                    If File.Exists(filename) Then
                         fs = New FileStream(filename, FileMode.Create, FileAccess.Write)
-                    Catch
-                        msg = "Cannot save as this filename.    "
-                        MessageBox.Show(msg, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                        Exit Sub
-                    End Try
-                Else
-                    fs = New FileStream(filename, FileMode.CreateNew, FileAccess.Write)
-                End If
+                    Else
+                        fs = New FileStream(filename, FileMode.CreateNew, FileAccess.Write)
+                    End If
+                Catch
+                    msg = "Cannot save as this filename.    "
+                    MessageBox.Show(msg, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End Try
 
                 Dim bw As BinaryWriter = New BinaryWriter(fs)
                 If Not (_bytesMain_R Is Nothing) Then
@@ -1021,15 +1045,16 @@ Namespace CommChk
             Try
                 Dim request As System.Net.HttpWebRequest = CType(System.Net.WebRequest.Create(updateCheckUrl), System.Net.HttpWebRequest)
                 Dim response As System.Net.HttpWebResponse = CType(request.GetResponse(), System.Net.HttpWebResponse)
-                Dim responseStream As Stream = response.GetResponseStream()
-                Dim fs As FileStream = New FileStream(updateCheckFullpath, FileMode.Create, FileAccess.Write)
-                While True
-                    Dim buf As Integer = responseStream.ReadByte()
-                    If buf = -1 Then Exit While
-                    fs.WriteByte(Convert.ToByte(buf))
-                End While
-                fs.Close()
-                responseStream.Close()
+                ' Using closes the response and the file also when the download fails, so the
+                ' file can be deleted below.
+                Using responseStream As Stream = response.GetResponseStream(), _
+                        fs As FileStream = New FileStream(updateCheckFullpath, FileMode.Create, FileAccess.Write)
+                    While True
+                        Dim buf As Integer = responseStream.ReadByte()
+                        If buf = -1 Then Exit While
+                        fs.WriteByte(Convert.ToByte(buf))
+                    End While
+                End Using
 
                 Dim iniUpdateCheck As New Telsano.Setting.AwIni(updateCheckFullpath)
                 ' The downloaded file is read as a settings file with section "Data". An empty or
@@ -1198,13 +1223,15 @@ Namespace CommChk
 
             ' Sends clicked before the loop empties the queue are joined in order and go out as
             ' one block.
-            If _bytesWaiting_W Is Nothing Then
-                _bytesWaiting_W = bytes
-            Else
-                Dim lenOld As Integer = getArrayLength(_bytesWaiting_W)
-                _bytesWaiting_W = getNewLengthArray(_bytesWaiting_W, lenOld + getArrayLength(bytes))
-                bytes.CopyTo(_bytesWaiting_W, lenOld)
-            End If
+            SyncLock _lockWaiting_W
+                If _bytesWaiting_W Is Nothing Then
+                    _bytesWaiting_W = bytes
+                Else
+                    Dim lenOld As Integer = getArrayLength(_bytesWaiting_W)
+                    _bytesWaiting_W = getNewLengthArray(_bytesWaiting_W, lenOld + getArrayLength(bytes))
+                    bytes.CopyTo(_bytesWaiting_W, lenOld)
+                End If
+            End SyncLock
         End Sub
 
         Private Sub buttonUpdateR_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonUpdateR.Click

@@ -7,6 +7,7 @@ using System.Windows.Forms;
 using System.Diagnostics;
 using Telsano;
 using Telsano.Comm;
+using Telsano.ExEncoding;
 
 namespace CommChk
 {
@@ -52,6 +53,7 @@ namespace CommChk
 		string[] _hex = new string[PORT_NUM_MAX];
 		string[] _decimal = new string[PORT_NUM_MAX];
 		string[] _ascii = new string[PORT_NUM_MAX];
+		AwCodeConvert _codeConvert = new AwCodeConvert();
 		Font _fontRegular;
 		Font _fontBold;
 
@@ -177,9 +179,10 @@ namespace CommChk
 		}
 
 		/// <summary>
-		/// Parses the text box into bytes using the given mode (0 hex, 1 decimal, 2 ASCII). It
-		/// returns null for empty input and for any other mode index, and a null result counts as
-		/// zero bytes everywhere it is used.
+		/// Parses the text box into bytes using the given mode (0 hex, 1 decimal, 2 ASCII, and 3
+		/// ISO, 4 EIA where the Professional edition offers them). It returns null for empty input
+		/// and for any other mode index, and a null result counts as zero bytes everywhere it is
+		/// used.
 		/// </summary>
 		private byte[] convertToBinary(string srcText, int srcMode)
 		{
@@ -252,9 +255,12 @@ namespace CommChk
 					break;
 
 				case 2:		//Text (Character) ASCII
+				case 3:		//Text (Character) ISO
+				case 4:		//Text (Character) EIA
 					// No trimming happens here, since spaces and line breaks are real data in
 					// ASCII mode. Each character maps to one byte, and characters outside ASCII
-					// come out as whatever Encoding.ASCII substitutes.
+					// come out as whatever Encoding.ASCII substitutes. ISO and EIA then convert
+					// that ASCII code.
 					if (srcText.Length == 0)
 					{
 						return null;
@@ -272,6 +278,8 @@ namespace CommChk
 						{
 							bytesBuff = System.Text.Encoding.ASCII.GetBytes(sBuff);
 							bytesReturn[k] = bytesBuff[0];
+							if (srcMode == 3) bytesReturn[k] = _codeConvert.ConvertToIso(bytesBuff[0], AwCodeType.Ascii);
+							if (srcMode == 4) bytesReturn[k] = _codeConvert.ConvertToEia(bytesBuff[0], AwCodeType.Ascii);
 						}
 					}
 					break;
@@ -342,9 +350,14 @@ namespace CommChk
 					break;
 
 				case 2:		//Text (Character) ASCII
+				case 3:		//Text (Character) ISO
+				case 4:		//Text (Character) EIA
 					for (int k = 0; k < len; k++)
 					{
-						sbReturn.Append(_ascii[srcBytes[k]]);
+						byte code = srcBytes[k];
+						if (destMode == 3) code = _codeConvert.ConvertToAscii(code, AwCodeType.Iso);
+						if (destMode == 4) code = _codeConvert.ConvertToAscii(code, AwCodeType.Eia);
+						sbReturn.Append(_ascii[code]);
 					}
 					break;
 			}

@@ -140,6 +140,7 @@ namespace CommChk
 		private bool	_autoUpdateEnabled_R	= false;
 		
 		private byte[]  _bytesWaiting_W	= null;
+		private readonly object	_lockWaiting_W	= new object();	// the loop's take and Send's append
 		
 		private bool	_enabled_LW		= false;
 		private int		_conditionIndex_LW	= 0;
@@ -1041,11 +1042,16 @@ namespace CommChk
 				// DoEvents is what keeps the form responsive and lets Disconnect clear _connected.
 				Application.DoEvents();
 				
-				// Bytes queued by the Send button are written all at once, and then the queue is
-				// emptied. The loop sleeps only when there is nothing to send.
+				// Bytes queued by the Send button are taken and the queue emptied at once, then
+				// written all at once, so a Send meanwhile (Thread ON) queues anew. The loop
+				// sleeps only when there is nothing to send.
 				if(_bytesWaiting_W != null) {
-					_comm.WriteBinary(_bytesWaiting_W);
-					_bytesWaiting_W = null;
+					byte[]	waitingBytes;
+					lock(_lockWaiting_W) {
+						waitingBytes	= _bytesWaiting_W;
+						_bytesWaiting_W	= null;
+					}
+					_comm.WriteBinary(waitingBytes);
 				} else {
 					System.Threading.Thread.Sleep(1);
 				}
@@ -1544,8 +1550,10 @@ namespace CommChk
 			// setupControls.
 			try {
 				// The port index is restored by position, so it can point to a different COM port
-				// if the available ports have changed.
-				comboPort.SelectedIndex			= int.Parse(_ini.GetValue(ini.User, ini.Port, 			"0"));
+				// if the available ports have changed. One beyond this start's list, such as a
+				// removed adapter, leaves "----" selected, so the settings after it are restored.
+				int		portIndex				= int.Parse(_ini.GetValue(ini.User, ini.Port, 			"0"));
+				if(portIndex < comboPort.Items.Count) { comboPort.SelectedIndex = portIndex; }
 				comboBaudRate.SelectedIndex		= int.Parse(_ini.GetValue(ini.User, ini.BaudRate,		"10"));
 				comboDataBits.SelectedIndex		= int.Parse(_ini.GetValue(ini.User, ini.DataBits,		"4"));
 				comboParity.SelectedIndex		= int.Parse(_ini.GetValue(ini.User, ini.Parity, 		"0"));
@@ -1645,7 +1653,14 @@ namespace CommChk
 			System.Windows.Forms.Cursor.Current	= Cursors.WaitCursor;
 			
 			//Stream
-			System.IO.FileStream	fStream		= new System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read);
+			System.IO.FileStream	fStream;
+			try {
+				fStream		= new System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read);
+			}catch {
+				// A file that cannot be opened, for example because it is locked, shows a message.
+				System.Windows.Forms.MessageBox.Show("Cannot load this file.    ", "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Information);
+				return;
+			}
 			System.IO.BinaryReader	bReader		= new System.IO.BinaryReader(fStream);
 			
 			//read
@@ -1686,7 +1701,14 @@ namespace CommChk
 			System.Windows.Forms.Cursor.Current	= Cursors.WaitCursor;
 			
 			//Stream
-			System.IO.FileStream	fStream		= new System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read);
+			System.IO.FileStream	fStream;
+			try {
+				fStream		= new System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read);
+			}catch {
+				// A file that cannot be opened, for example because it is locked, shows a message.
+				System.Windows.Forms.MessageBox.Show("Cannot load this file.    ", "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Information);
+				return;
+			}
 			System.IO.BinaryReader	bReader		= new System.IO.BinaryReader(fStream);
 			
 			//read
@@ -1740,24 +1762,24 @@ namespace CommChk
 			
 			// An existing file is truncated with Create. CreateNew is used only when the file is
 			// absent.
-			if(System.IO.File.Exists(filename)){
-				try {
-					fStream = new System.IO.FileStream(filename, 
+			try {
+				if(System.IO.File.Exists(filename)){
+					fStream = new System.IO.FileStream(filename,
 						System.IO.FileMode.Create, System.IO.FileAccess.Write);
-				}catch {
-					string	dlgMsg = "Cannot save as this filename.    ";
-					
-					System.Windows.Forms.MessageBox.Show(
-						dlgMsg, 
-						"Confirmation", 
-						MessageBoxButtons.OK, 
-						MessageBoxIcon.Information
-					);
-					return;
+				} else {
+					fStream = new System.IO.FileStream(filename,
+						System.IO.FileMode.CreateNew, System.IO.FileAccess.Write);
 				}
-			} else {
-				fStream = new System.IO.FileStream(filename, 
-					System.IO.FileMode.CreateNew, System.IO.FileAccess.Write);
+			}catch {
+				string	dlgMsg = "Cannot save as this filename.    ";
+					
+				System.Windows.Forms.MessageBox.Show(
+					dlgMsg, 
+					"Confirmation", 
+					MessageBoxButtons.OK, 
+					MessageBoxIcon.Information
+				);
+				return;
 			}
 			
 			bWriter = new System.IO.BinaryWriter(fStream);
@@ -1807,24 +1829,24 @@ namespace CommChk
 			System.IO.FileStream	fStream		= null;
 			System.IO.BinaryWriter	bWriter		= null;
 			
-			if(System.IO.File.Exists(filename)){
-				try {
-					fStream = new System.IO.FileStream(filename, 
+			try {
+				if(System.IO.File.Exists(filename)){
+					fStream = new System.IO.FileStream(filename,
 						System.IO.FileMode.Create, System.IO.FileAccess.Write);
-				}catch {
-					string	dlgMsg = "Cannot save as this filename.    ";
-					
-					System.Windows.Forms.MessageBox.Show(
-						dlgMsg, 
-						"Confirmation", 
-						MessageBoxButtons.OK, 
-						MessageBoxIcon.Information
-					);
-					return;
+				} else {
+					fStream = new System.IO.FileStream(filename,
+						System.IO.FileMode.CreateNew, System.IO.FileAccess.Write);
 				}
-			} else {
-				fStream = new System.IO.FileStream(filename, 
-					System.IO.FileMode.CreateNew, System.IO.FileAccess.Write);
+			}catch {
+				string	dlgMsg = "Cannot save as this filename.    ";
+					
+				System.Windows.Forms.MessageBox.Show(
+					dlgMsg, 
+					"Confirmation", 
+					MessageBoxButtons.OK, 
+					MessageBoxIcon.Information
+				);
+				return;
 			}
 			
 			bWriter = new System.IO.BinaryWriter(fStream);
@@ -1897,21 +1919,21 @@ namespace CommChk
 			try {
 				System.Net.HttpWebRequest	httpReq		= (System.Net.HttpWebRequest)System.Net.WebRequest.Create(url);
 				System.Net.HttpWebResponse	httpRes		= (System.Net.HttpWebResponse)httpReq.GetResponse();
-				System.IO.Stream			target		= httpRes.GetResponseStream();
-				System.IO.FileStream		tmpFile		= new System.IO.FileStream(tmpFilePath, 
+				
+				// using closes the response and the file also when the download fails, so the
+				// file can be deleted below.
+				int		b;
+				using(System.IO.Stream			target		= httpRes.GetResponseStream())
+				using(System.IO.FileStream		tmpFile		= new System.IO.FileStream(tmpFilePath, 
 					System.IO.FileMode.Create, 
 					System.IO.FileAccess.Write
-				);
-				
-				int		b;
-				while(true) {
-					b = target.ReadByte();
-					if(b == -1) { break; }
-					tmpFile.WriteByte(System.Convert.ToByte(b));
+				)) {
+					while(true) {
+						b = target.ReadByte();
+						if(b == -1) { break; }
+						tmpFile.WriteByte(System.Convert.ToByte(b));
+					}
 				}
-
-				tmpFile.Close();
-				target.Close();
 				
 				// The file is read as an INI file with a Data section holding Date, Version, URL
 				// and Message.
@@ -2132,12 +2154,14 @@ namespace CommChk
 			}
 			
 			//Wait
-			if(_bytesWaiting_W == null) {
-				_bytesWaiting_W = sendBytes;
-			} else {
-				int		waitingLength	= getArrayLength(_bytesWaiting_W);
-				_bytesWaiting_W	= getNewLengthArray(_bytesWaiting_W, waitingLength + getArrayLength(sendBytes));
-				sendBytes.CopyTo(_bytesWaiting_W, waitingLength);
+			lock(_lockWaiting_W) {
+				if(_bytesWaiting_W == null) {
+					_bytesWaiting_W = sendBytes;
+				} else {
+					int		waitingLength	= getArrayLength(_bytesWaiting_W);
+					_bytesWaiting_W	= getNewLengthArray(_bytesWaiting_W, waitingLength + getArrayLength(sendBytes));
+					sendBytes.CopyTo(_bytesWaiting_W, waitingLength);
+				}
 			}
 		}
 		

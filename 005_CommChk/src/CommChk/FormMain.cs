@@ -89,6 +89,8 @@ namespace CommChk
 		private Boolean _textChanged_R;
 
 		private Byte[] _bytesWaiting_W;
+		// The comm loop's take of _bytesWaiting_W and the Send button's append run under this.
+		private readonly Object _lockWaiting_W = new Object();
 
 		private Boolean _autoUpdateEnabled_R;
 
@@ -299,10 +301,16 @@ namespace CommChk
 				// 自動送信データがある場合は送信
 				if (_bytesWaiting_W != null)
 				{
-					// A write queued by the Send button is taken here and the slot is cleared.
+					// A write queued by the Send button is taken here and the slot is cleared at
+					// once, before the write, so a Send meanwhile (Thread ON) fills a new slot.
 					// Sleep runs only on an idle pass, so back-to-back sends are not delayed.
-					_comm.WriteBinary(_bytesWaiting_W);
-					_bytesWaiting_W = null;
+					Byte[] waiting;
+					lock (_lockWaiting_W)
+					{
+						waiting = _bytesWaiting_W;
+						_bytesWaiting_W = null;
+					}
+					_comm.WriteBinary(waiting);
 				}
 				else
 				{
@@ -852,8 +860,10 @@ namespace CommChk
 				// Saved values are combo indices, not values. If any entry is out of range or does
 				// not parse, the catch ends the restore, and the remaining combos keep the
 				// defaults set in setupControls. The port index depends on which ports were found
-				// at startup, so it may point to a different COM port on a later run.
-				comboPort.SelectedIndex =       Int32.Parse(_ini.GetValue(ini.User, ini.Port,        "0"));
+				// at startup, so it may point to a different COM port on a later run; one beyond
+				// this start's list, such as a removed adapter, leaves "----" selected.
+				Int32 portIndex =               Int32.Parse(_ini.GetValue(ini.User, ini.Port,        "0"));
+				if (portIndex < comboPort.Items.Count) comboPort.SelectedIndex = portIndex;
 				comboBaudRate.SelectedIndex =   Int32.Parse(_ini.GetValue(ini.User, ini.BaudRate,   "10"));
 				comboDataBits.SelectedIndex =   Int32.Parse(_ini.GetValue(ini.User, ini.DataBits,    "4"));
 				comboParity.SelectedIndex =     Int32.Parse(_ini.GetValue(ini.User, ini.Parity,      "0"));
@@ -959,7 +969,20 @@ namespace CommChk
 			{
 				Cursor.Current = Cursors.WaitCursor;
 
-				FileStream   fs = new FileStream(fileName, FileMode.Open, FileAccess.Read);
+				FileStream   fs;
+
+				// A file that cannot be opened, for example because it is locked, shows a message.
+				try
+				{
+					fs = new FileStream(fileName, FileMode.Open, FileAccess.Read);
+				}
+				catch
+				{
+					MessageBox.Show("Cannot load this file.    ", "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+
+					return;
+				}
+
 				BinaryReader br = new BinaryReader(fs);
 
 				Byte[] bytes = new Byte[fs.Length];
@@ -997,7 +1020,20 @@ namespace CommChk
 			{
 				Cursor.Current = Cursors.WaitCursor;
 
-				FileStream   fs = new FileStream(fileName, FileMode.Open, FileAccess.Read);
+				FileStream   fs;
+
+				// A file that cannot be opened, for example because it is locked, shows a message.
+				try
+				{
+					fs = new FileStream(fileName, FileMode.Open, FileAccess.Read);
+				}
+				catch
+				{
+					MessageBox.Show("Cannot load this file.    ", "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+
+					return;
+				}
+
 				BinaryReader br = new BinaryReader(fs);
 
 				Byte[] bytes = new Byte[fs.Length];
@@ -1044,26 +1080,26 @@ namespace CommChk
 
 				FileStream fs;
 
-				// An existing file is overwritten with Create. A failure there, such as a
-				// read-only file, shows a message instead of throwing. New files use CreateNew.
-				if (File.Exists(fileName))
+				// An existing file is overwritten with Create, and new files use CreateNew. A
+				// failure, such as a read-only file or folder, shows a message instead of throwing.
+				try
 				{
-					try
+					if (File.Exists(fileName))
 					{
 						fs = new FileStream(fileName, FileMode.Create, FileAccess.Write);
 					}
-					catch
+					else
 					{
-						String altText1 = "Cannot save as this filename.    ";
-
-						MessageBox.Show(altText1, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
-
-						return;
+						fs = new FileStream(fileName, FileMode.CreateNew, FileAccess.Write);
 					}
 				}
-				else
+				catch
 				{
-					fs = new FileStream(fileName, FileMode.CreateNew, FileAccess.Write);
+					String altText1 = "Cannot save as this filename.    ";
+
+					MessageBox.Show(altText1, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+
+					return;
 				}
 
 				BinaryWriter bw = new BinaryWriter(fs);
@@ -1105,24 +1141,24 @@ namespace CommChk
 
 				FileStream fs;
 
-				if (File.Exists(fileName))
+				try
 				{
-					try
+					if (File.Exists(fileName))
 					{
 						fs = new FileStream(fileName, FileMode.Create, FileAccess.Write);
 					}
-					catch
+					else
 					{
-						String altText1 = "Cannot save as this filename.    ";
-
-						MessageBox.Show(altText1, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
-
-						return;
+						fs = new FileStream(fileName, FileMode.CreateNew, FileAccess.Write);
 					}
 				}
-				else
+				catch
 				{
-					fs = new FileStream(fileName, FileMode.CreateNew, FileAccess.Write);
+					String altText1 = "Cannot save as this filename.    ";
+
+					MessageBox.Show(altText1, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+
+					return;
 				}
 
 				BinaryWriter bw = new BinaryWriter(fs);
@@ -1184,26 +1220,25 @@ namespace CommChk
 			{
 				HttpWebRequest req = (HttpWebRequest)WebRequest.Create(url);
 				HttpWebResponse res = (HttpWebResponse)req.GetResponse();
-				Stream resSt = res.GetResponseStream();
-
-				FileStream fs = new FileStream(dest, FileMode.Create, FileAccess.Write);
-
 				Int32 alt = 0;
 
-				for (;;)
+				// using closes the response and the file also when the download fails, so the
+				// delete after the catch can remove it.
+				using (Stream resSt = res.GetResponseStream())
+				using (FileStream fs = new FileStream(dest, FileMode.Create, FileAccess.Write))
 				{
-					alt = resSt.ReadByte();
-
-					if (alt < 0)
+					for (;;)
 					{
-						break;
+						alt = resSt.ReadByte();
+
+						if (alt < 0)
+						{
+							break;
+						}
+
+						fs.WriteByte(Convert.ToByte(alt));
 					}
-
-					fs.WriteByte(Convert.ToByte(alt));
 				}
-
-				fs.Close();
-				resSt.Close();
 
 				AwIni ini = new AwIni(dest);
 
@@ -1411,15 +1446,18 @@ namespace CommChk
 
 			// If a previous send has not been taken by the comm loop yet, the new bytes are
 			// appended behind it instead of replacing it.
-			if (_bytesWaiting_W == null)
+			lock (_lockWaiting_W)
 			{
-				_bytesWaiting_W = wait;
-			}
-			else
-			{
-				Int32 sixe = getArrayLength(_bytesWaiting_W);
-				_bytesWaiting_W = getNewLengthArray(_bytesWaiting_W, sixe + getArrayLength(wait));
-				wait.CopyTo(_bytesWaiting_W, sixe);
+				if (_bytesWaiting_W == null)
+				{
+					_bytesWaiting_W = wait;
+				}
+				else
+				{
+					Int32 sixe = getArrayLength(_bytesWaiting_W);
+					_bytesWaiting_W = getNewLengthArray(_bytesWaiting_W, sixe + getArrayLength(wait));
+					wait.CopyTo(_bytesWaiting_W, sixe);
+				}
 			}
 		}
 

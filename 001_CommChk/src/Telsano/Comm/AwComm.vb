@@ -446,7 +446,9 @@ Public Class AwComm
         Dim portName As String = "\\.\COM" + _portNumber.ToString
 
         ' Share mode 0 opens the port exclusively, so this fails while another handle holds it.
-        ' Comm devices must be opened with OPEN_EXISTING.
+        ' Comm devices must be opened with OPEN_EXISTING. A port this object still holds is
+        ' closed first, so its handle is not lost.
+        ClosePort()
         _handle = apiCreateFile(portName, (GENERIC_READ Or GENERIC_WRITE), 0, 0, OPEN_EXISTING, 0, IntPtr.Zero)
         ' -1 is INVALID_HANDLE_VALUE.
         If _handle.ToInt32 <> -1 Then
@@ -493,8 +495,10 @@ Public Class AwComm
 
     Public Function ClosePort() As Boolean
         Dim ret As Integer
-        ' Returns False when CloseHandle fails, for example when no port was opened.
+        ' Returns False when CloseHandle fails, for example when no port was opened. The handle
+        ' is dropped, so a second call cannot close a handle that was since reused.
         ret = apiCloseHandle(_handle)
+        _handle = IntPtr.Zero
         If ret Then
             Return True
         End If

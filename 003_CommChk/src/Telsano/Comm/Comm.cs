@@ -315,7 +315,8 @@ namespace Telsano.Comm
             string portName = "\\\\.\\COM" + _portNumber.ToString(); 
 
             // Share mode 0 opens the port exclusively, so this fails while another program holds
-            // it.
+            // it. A port this object still holds is closed first, so its handle is not lost.
+            ClosePort();
             _handle = apiCreateFile(portName, GENERIC_READ | GENERIC_WRITE, 0, 0, OPEN_EXISTING, 0, IntPtr.Zero);
             // CreateFile signals failure with an invalid handle value of -1.
             if (_handle.ToInt32() != -1) {
@@ -362,6 +363,8 @@ namespace Telsano.Comm
             int res;
 
             res = apiCloseHandle(_handle);
+            // The handle is dropped, so a second call cannot close a handle that was since reused.
+            _handle = IntPtr.Zero;
 
             if(res != 0) {
                 return true;

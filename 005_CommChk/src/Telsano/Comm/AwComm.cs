@@ -765,7 +765,9 @@ namespace Telsano.Comm
 			portName = "\\\\.\\COM" + _portNumber.ToString();
 
 			// Share mode 0 gives exclusive access, so opening a port held by another program
-			// fails. OPEN_EXISTING is required for comm devices.
+			// fails. OPEN_EXISTING is required for comm devices. A port this object still holds is
+			// closed first, so its handle is not lost.
+			ClosePort();
 			_handle = apiCreateFile(portName, (GENERIC_READ + GENERIC_WRITE), 0, 0, OPEN_EXISTING, 0, IntPtr.Zero);
 
 			// -1 is INVALID_HANDLE_VALUE.
@@ -831,9 +833,10 @@ namespace Telsano.Comm
 		{
 			int res=0;
 
-			// Also called by OpenPort after a failed setup step. The handle value is kept after
-			// closing.
+			// Also called by OpenPort after a failed setup step. The handle is dropped after
+			// closing, so a second call cannot close a handle that was since reused.
 			res = apiCloseHandle(_handle);
+			_handle = IntPtr.Zero;
 			if (res != 0)
 			{		
 				return true;
