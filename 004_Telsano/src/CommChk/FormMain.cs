@@ -1764,15 +1764,15 @@ namespace CommChk
 			// absent.
 			try {
 				if(System.IO.File.Exists(filename)){
-					fStream = new System.IO.FileStream(filename,
+					fStream = new System.IO.FileStream(filename, 
 						System.IO.FileMode.Create, System.IO.FileAccess.Write);
 				} else {
-					fStream = new System.IO.FileStream(filename,
+					fStream = new System.IO.FileStream(filename, 
 						System.IO.FileMode.CreateNew, System.IO.FileAccess.Write);
 				}
 			}catch {
 				string	dlgMsg = "Cannot save as this filename.    ";
-					
+				
 				System.Windows.Forms.MessageBox.Show(
 					dlgMsg, 
 					"Confirmation", 
@@ -1831,15 +1831,15 @@ namespace CommChk
 			
 			try {
 				if(System.IO.File.Exists(filename)){
-					fStream = new System.IO.FileStream(filename,
+					fStream = new System.IO.FileStream(filename, 
 						System.IO.FileMode.Create, System.IO.FileAccess.Write);
 				} else {
-					fStream = new System.IO.FileStream(filename,
+					fStream = new System.IO.FileStream(filename, 
 						System.IO.FileMode.CreateNew, System.IO.FileAccess.Write);
 				}
 			}catch {
 				string	dlgMsg = "Cannot save as this filename.    ";
-					
+				
 				System.Windows.Forms.MessageBox.Show(
 					dlgMsg, 
 					"Confirmation", 
