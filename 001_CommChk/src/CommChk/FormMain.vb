@@ -1529,7 +1529,7 @@ Namespace CommChk
         ''' </summary>
         Private Sub checkConnect_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles checkConnect.CheckedChanged
             ' ローカル変数の定義
-            Dim openResltn As Boolean
+            Dim opened As Boolean
 
             ' フォント設定
             If checkConnect.Checked Then
@@ -1559,9 +1559,9 @@ Namespace CommChk
                 ' Timeout
                 _comm.TimeOut = Int32.Parse(comboTimeOut.Text)
 
-                openResltn = _comm.OpenPort()
+                opened = _comm.OpenPort()
 
-                If openResltn Then
+                If opened Then
                     _connected = True
 
                     ' 通信パラメータ一時時点における同期
