@@ -1394,7 +1394,7 @@ Namespace CommChk
             Dim writeData() As Byte
             Dim writeData_length As Integer
             Dim writeData_temp() As Byte
-            Dim writeData_buff As Integer
+            Dim waitingLength As Integer
 
             ' データを確認する
             If getArrayLength(_bytesMain_W) = 0 Then Exit Sub
@@ -1429,11 +1429,11 @@ Namespace CommChk
                     _bytesWaiting_W = writeData
                 Else
                     ' 存在する場合は、既存バッファー＋既存バッファー長の部分に新しいバッファーを加える
-                    writeData_buff = getArrayLength(_bytesWaiting_W)
+                    waitingLength = getArrayLength(_bytesWaiting_W)
                     ' If the loop has not yet taken the previous press, the new bytes are appended
                     ' behind it, so presses are never dropped or reordered.
-                    _bytesWaiting_W = getNewLengthArray(_bytesWaiting_W, writeData_buff + getArrayLength(writeData))
-                    writeData.CopyTo(_bytesWaiting_W, writeData_buff)
+                    _bytesWaiting_W = getNewLengthArray(_bytesWaiting_W, waitingLength + getArrayLength(writeData))
+                    writeData.CopyTo(_bytesWaiting_W, waitingLength)
                 End If
             End SyncLock
         End Sub
