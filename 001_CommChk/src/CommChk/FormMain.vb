@@ -470,7 +470,7 @@ Namespace CommChk
                         Catch
                             ' Bad tokens and values above FF both land here. Example: "1G 100 0A"
                             ' becomes 00 00 0A.
-                            byteArray(dataIndex) = CType(0, Byte)
+                            byteArray(dataIndex) = 0
                         End Try
                     Next
 
@@ -495,7 +495,7 @@ Namespace CommChk
                         Try
                             byteArray(dataIndex) = Convert.ToByte(stringArray(dataIndex), 10)
                         Catch
-                            byteArray(dataIndex) = CType(0, Byte)
+                            byteArray(dataIndex) = 0
                         End Try
                     Next
 
@@ -514,7 +514,7 @@ Namespace CommChk
                         ' encoding.
                         If buffString = _charNull Then
                             ' Nullの場合
-                            byteArray(strIndex) = CType(0, Byte)
+                            byteArray(strIndex) = 0
                         Else
                             ' 上記以外の場合
                             byteArrayForAscii = Encoding.ASCII.GetBytes(buffString)
@@ -537,7 +537,7 @@ Namespace CommChk
                         ' converter, so characters outside ASCII are lost before the mapping.
                         If buffString_iso = _charNull Then
                             ' Nullの場合
-                            byteArray(strIndex) = CType(0, Byte)
+                            byteArray(strIndex) = 0
                         Else
                             ' 上記以外の場合
                             ' Ascii化する
@@ -560,7 +560,7 @@ Namespace CommChk
                         buffString_eia = srcText.Substring(strIndex, 1)
                         If buffString_eia = _charNull Then
                             ' Nullの場合
-                            byteArray(strIndex) = CType(0, Byte)
+                            byteArray(strIndex) = 0
                         Else
                             ' 上記以外の場合
                             ' Ascii化する
@@ -616,7 +616,7 @@ Namespace CommChk
                     ' a full line is 48 characters plus CRLF, 50 in all. Example: a buffer of 53
                     ' characters resumes at column 3, and the break comes after 15 more bytes.
                     For dataIndex = 0 To byteArrayLen - 1
-                        destStringBuilder.Append(_hex(CType(srcBytes(dataIndex), Integer)) & " ")
+                        destStringBuilder.Append(_hex(srcBytes(dataIndex)) & " ")
                         lineColumn += 3
                         If LINE_BYTES_HEX * 3 <= lineColumn Then
                             destStringBuilder.Append(vbCrLf)
@@ -631,7 +631,7 @@ Namespace CommChk
                     ' bytes, so a full line is also 48 plus CRLF. Example: a buffer of 58
                     ' characters resumes at column 8, and the break comes after 10 more bytes.
                     For dataIndex = 0 To byteArrayLen - 1
-                        destStringBuilder.Append(_decimal(CType(srcBytes(dataIndex), Integer)) & " ")
+                        destStringBuilder.Append(_decimal(srcBytes(dataIndex)) & " ")
                         lineColumn += 4
                         If LINE_BYTES_DECIMAL * 4 <= lineColumn Then
                             destStringBuilder.Append(vbCrLf)
@@ -642,7 +642,7 @@ Namespace CommChk
                 Case 2
                     ' text / ascii
                     For dataIndex = 0 To byteArrayLen - 1
-                        destStringBuilder.Append(_ascii(CType(srcBytes(dataIndex), Integer)))
+                        destStringBuilder.Append(_ascii(srcBytes(dataIndex)))
                     Next
 
                 Case 3
@@ -652,7 +652,7 @@ Namespace CommChk
                         buffByte_ascii(0) = _codeConvert.ConvertToAscii( _
                             srcBytes(dataIndexForIso), _
                             AwCodeType.Iso)
-                        destStringBuilder.Append(_ascii(CType(buffByte_ascii(0), Integer)))
+                        destStringBuilder.Append(_ascii(buffByte_ascii(0)))
                     Next
 
                 Case 4
@@ -662,7 +662,7 @@ Namespace CommChk
                         buffByte_ascii(0) = _codeConvert.ConvertToAscii( _
                             srcBytes(dataIndexForEia), _
                             AwCodeType.Eia)
-                        destStringBuilder.Append(_ascii(CType(buffByte_ascii(0), Integer)))
+                        destStringBuilder.Append(_ascii(buffByte_ascii(0)))
                     Next
 
             End Select
