@@ -508,13 +508,13 @@ Public Class AwComm
     Public Function WriteBinary(ByVal srcData() As Byte) As Boolean
         Dim size As Integer = srcData.Length
         Dim ret As Integer
-        Dim writed As Integer = 0
-        ret = apiWriteFile(_handle, srcData, size, writed, 0)
+        Dim written As Integer = 0
+        ret = apiWriteFile(_handle, srcData, size, written, 0)
         If ret Then
             ' Returns True only if every byte was accepted within the write timeout of 10 ms per
             ' byte plus TimeOut. Example: 100 bytes at the default allow 2000 ms. Passing Nothing
             ' as srcData throws at Length.
-            If size = writed Then
+            If size = written Then
                 Return True
             End If
             Return False
@@ -525,11 +525,11 @@ Public Class AwComm
 
     Public Function WriteText(ByVal srcData As String) As Boolean
 
-        Dim writedData() As Byte
+        Dim writeData() As Byte
         ' Characters outside 7-bit ASCII are sent as "?".
-        writedData = System.Text.Encoding.ASCII.GetBytes(srcData)
+        writeData = System.Text.Encoding.ASCII.GetBytes(srcData)
 
-        Return WriteBinary(writedData)
+        Return WriteBinary(writeData)
     End Function
 
     Public Overloads Function ReadBinary() As Byte()
@@ -546,7 +546,7 @@ Public Class AwComm
 
     Public Overloads Function ReadBinary(ByVal readLength As Integer) As Byte()
         Dim ret As Integer
-        Dim readed As Integer = 0
+        Dim bytesRead As Integer = 0
         Dim buf() As Byte
         ' Zero or negative lengths return Nothing without reading.
         If readLength <= 0 Then
@@ -555,11 +555,11 @@ Public Class AwComm
         ReDim buf(readLength - 1)
         ' Passing buf(0) by reference hands ReadFile the address of the array's first byte.
         ' readLength must therefore not exceed the array length.
-        ret = apiReadFile(_handle, buf(0), readLength, readed, 0)
+        ret = apiReadFile(_handle, buf(0), readLength, bytesRead, 0)
         If ret Then
             ' Reads are all or nothing. If the timeout ends the read early, the bytes that did
             ' arrive are taken from the queue but not returned.
-            If readLength = readed Then
+            If readLength = bytesRead Then
                 Return buf
             Else
                 Return (Nothing)
