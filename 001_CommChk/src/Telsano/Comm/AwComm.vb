@@ -620,16 +620,15 @@ Public Class AwComm
 
         Select Case f
             ' Two-bit fields are cleared first. Then value 1 sets the low bit, 2 the high bit and
-            ' 3 both. SETXOFF, SETXON and SETRTS are matched here only as the numbers 1, 2 and 3.
-            ' Any other value, including 0, leaves both bits cleared.
+            ' 3 both. Any other value, including 0, leaves both bits cleared.
             Case DCB_fBitFields.fDtrControl, DCB_fBitFields.fRtsControl
                 _dcb.fBitFields = _dcb.fBitFields And Not mask
                 Select Case value
-                    Case SETXOFF
+                    Case 1
                         _dcb.fBitFields = _dcb.fBitFields Or offset
-                    Case SETXON
+                    Case 2
                         _dcb.fBitFields = _dcb.fBitFields Or (offset * 2)
-                    Case SETRTS
+                    Case 3
                         _dcb.fBitFields = _dcb.fBitFields Or mask
                 End Select
             Case Else
