@@ -260,13 +260,13 @@ Namespace CommChk
             comboModeR.SelectedIndex = 0
 
             ' 任意信号送信
-            For j = 0 To ONE_K \ 4 - 1
+            For j = 0 To 255
                 strValue = "0x" & j.ToString("X2") & " (" & j.ToString("000") & ")"
                 comboMin.Items.Add(strValue)
                 comboMax.Items.Add(strValue)
             Next
             comboMin.SelectedIndex = 0
-            comboMax.SelectedIndex = ONE_K \ 4 - 1
+            comboMax.SelectedIndex = 255
 
             ' The order here must match the Case numbers in beginCommLoop.
             comboCondition.Items.Add("None")
