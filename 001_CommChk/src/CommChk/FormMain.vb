@@ -679,19 +679,19 @@ Namespace CommChk
         ''' </summary>
         Private Sub setupDataForConvert()
             ' ローカル変数の定義
-            Dim decimalByteBuff(0) As Byte
+            Dim buffer(0) As Byte
 
             ' 16進数のデータを作成
             Dim dataIndex As Integer
             For dataIndex = 0 To 256 - 1
-                decimalByteBuff(0) = CType(dataIndex, Byte)
-                _hex(dataIndex) = decimalByteBuff(0).ToString("X2")
+                buffer(0) = CType(dataIndex, Byte)
+                _hex(dataIndex) = buffer(0).ToString("X2")
             Next dataIndex
 
             ' 10進数のデータを作成
             For dataIndex = 0 To 256 - 1
-                decimalByteBuff(0) = CType(dataIndex, Byte)
-                _decimal(dataIndex) = decimalByteBuff(0).ToString("D3")
+                buffer(0) = CType(dataIndex, Byte)
+                _decimal(dataIndex) = buffer(0).ToString("D3")
             Next dataIndex
 
             ' 1バイト目はNullをChar化
@@ -700,8 +700,8 @@ Namespace CommChk
             For dataIndex = 1 To 128 - 1
                 ' Codes 1 to 127 map to their own ASCII character; control codes such as CR and LF
                 ' go into the box as they are.
-                decimalByteBuff(0) = CType(dataIndex, Byte)
-                _ascii(dataIndex) = Encoding.ASCII.GetString(decimalByteBuff)
+                buffer(0) = CType(dataIndex, Byte)
+                _ascii(dataIndex) = Encoding.ASCII.GetString(buffer)
             Next dataIndex
             ' テーブル定義③
             For dataIndex = 128 To 256 - 1
