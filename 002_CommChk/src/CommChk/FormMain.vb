@@ -274,9 +274,6 @@ Namespace CommChk
         ''' setting.
         ''' </summary>
         Private Sub beginCommLoop()
-            Const unUseThread As Boolean = False
-            Const useThread As Boolean = True
-
             Dim byte_LW() As Byte = New Byte(0) {}
             Dim waitingBytes() As Byte
 
@@ -288,7 +285,7 @@ Namespace CommChk
             ' byte.
             waitCount = CInt(10000000 / _comm.BaudRate) * 10
 
-            While _connected = useThread
+            While _connected
                 ' DoEvents lets clicks, including unchecking Connect, be handled while the loop
                 ' runs on the UI thread. _connected can therefore change during this call, which
                 ' is why it is tested again before reading and writing.
@@ -307,12 +304,12 @@ Namespace CommChk
                     System.Threading.Thread.Sleep(1)
                 End If
 
-                If (0 < _comm.ReadBufferDataSize) And _connected = useThread Then
+                If (0 < _comm.ReadBufferDataSize) And _connected Then
                     Dim readBytes() As Byte = _comm.ReadBinary()
-                    Dim readText As String = convertToText(readBytes, _mode_R, useThread)
+                    Dim readText As String = convertToText(readBytes, _mode_R, True)
                     ' With auto update off, received text only accumulates in _sbBuff_R and is
                     ' shown by the Update button.
-                    If _autoUpdateEnabled_R = useThread Then
+                    If _autoUpdateEnabled_R Then
                         appendText_OnThread(textDataR, readText)
                     End If
                     _sbBuff_R.Append(readText)
@@ -323,7 +320,7 @@ Namespace CommChk
                     _bytesLen_R += getArrayLength(readBytes)
                 End If
 
-                If _enabled_LW = useThread Then
+                If _enabled_LW Then
 
                     Dim conditionMet As Boolean = False
 
@@ -332,34 +329,34 @@ Namespace CommChk
                             conditionMet = True
 
                         Case 1
-                            If _comm.Cts = unUseThread Then
+                            If Not _comm.Cts Then
                                 conditionMet = True
                             End If
 
                         Case 2
-                            If _comm.Cts = useThread Then
+                            If _comm.Cts Then
                                 conditionMet = True
                             End If
 
                         Case 3
-                            If _comm.Dsr = unUseThread Then
+                            If Not _comm.Dsr Then
                                 conditionMet = True
                             End If
 
                         Case 4
-                            If _comm.Dsr = useThread Then
+                            If _comm.Dsr Then
                                 conditionMet = True
                             End If
 
                     End Select
 
-                    If conditionMet = useThread Then
+                    If conditionMet Then
                         ' The n-th byte is due at n * waitCount ticks after the start time, not
                         ' after the previous write. If the loop falls behind, due bytes go out on
                         ' consecutive passes until the schedule is met again. The +1 keeps the
                         ' first byte from going out on a zero-tick difference.
                         If CLng(waitCount) * _wroteCount_LW + 1 <= System.DateTime.Now.Ticks - _startTicks_LW Then
-                            If _connected = useThread Then
+                            If _connected Then
                                 byte_LW(0) = _currentValue_LW
                                 _comm.WriteBinary(byte_LW)
                                 _wroteCount_LW += 1
