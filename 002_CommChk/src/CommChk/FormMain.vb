@@ -621,14 +621,12 @@ Namespace CommChk
 
         Private Sub setupCommStateMonitor()
 
-            Const usedt As Boolean = True
-
             If _comm Is Nothing Then
                 Return
             End If
 
             Dim text_CTS As String
-            If _comm.Cts = usedt Then
+            If _comm.Cts Then
                 text_CTS = "CTS- ON"
             Else
                 text_CTS = "CTS-OFF"
@@ -637,7 +635,7 @@ Namespace CommChk
             setControlText_OnThread(labelCts, text_CTS)
 
             Dim text_DSR As String
-            If _comm.Dsr = usedt Then
+            If _comm.Dsr Then
                 text_DSR = "DSR- ON"
             Else
                 text_DSR = "DSR-OFF"
