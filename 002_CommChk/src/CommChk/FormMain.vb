@@ -133,7 +133,6 @@ Namespace CommChk
         Private _fontBold As Font
 
         Private Sub setupControls()
-            Const usePort As Boolean = True
             Dim itemText As String = ""
 
             '---------------------------------------------------------
@@ -145,7 +144,7 @@ Namespace CommChk
             ' are listed, and ports in use are omitted. Index 0 is the "----" placeholder.
             For loopingPortNumber As Integer = 1 To PORT_NUM_MAX
                 _comm.PortNumber = loopingPortNumber
-                If _comm.OpenPort() = usePort Then
+                If _comm.OpenPort() Then
                     comboPort.Items.Add("COM" & loopingPortNumber.ToString())
                     _comm.ClosePort()
                 End If
