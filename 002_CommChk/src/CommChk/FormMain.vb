@@ -1317,9 +1317,9 @@ Namespace CommChk
 
                 _comm.TimeOut = Integer.Parse(comboTimeOut.Text)
 
-                Dim ret As Boolean = _comm.OpenPort()
+                Dim opened As Boolean = _comm.OpenPort()
 
-                If ret = isChecked Then
+                If opened Then
                     _connected = True
 
                     ' Line states chosen before connecting are applied once the port is open.
@@ -1376,7 +1376,7 @@ Namespace CommChk
             Else
                 ' The port is closed only if it was opened, which keeps the failed-open path from
                 ' closing it.
-                If _connected = isChecked Then
+                If _connected Then
                     _connected = False
                     _comm.ClosePort()
 
