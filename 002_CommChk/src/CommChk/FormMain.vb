@@ -654,13 +654,13 @@ Namespace CommChk
         ''' 0.
         ''' </summary>
         Private Function getNewLengthArray(ByVal targetArray() As Byte, ByVal newLength As Integer) As Byte()
-            Dim local_newArray() As Byte = New Byte(newLength - 1) {}
+            Dim destArray() As Byte = New Byte(newLength - 1) {}
             If targetArray.Length <= newLength Then
-                Array.Copy(targetArray, local_newArray, targetArray.Length)
+                Array.Copy(targetArray, destArray, targetArray.Length)
             Else
-                Array.Copy(targetArray, local_newArray, newLength)
+                Array.Copy(targetArray, destArray, newLength)
             End If
-            Return local_newArray
+            Return destArray
         End Function
         Private Function getArrayLength(ByVal targetArray() As Byte) As Integer
             If targetArray Is Nothing Then
