@@ -391,7 +391,6 @@ Namespace CommChk
             Dim splitStr() As String = Nothing
 
             Dim byteOne() As Byte = Nothing
-            splitStr = Nothing
 
             Dim loopingIndex As Integer
             Dim targetString As String
