@@ -30,7 +30,7 @@ Namespace CommChk
         ' コンスタント
         '
         Private Const ONE_K As Integer = 1024
-        Private Const ONE_M As Integer = 1048576
+        Private Const ONE_M As Integer = 1024 * ONE_K
 
         ''' <summary>
         ''' With the spacing in convertToText, both widths give 50-character lines including CRLF.
