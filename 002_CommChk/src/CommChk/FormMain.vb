@@ -1018,7 +1018,7 @@ Namespace CommChk
 
         Private Sub menuHelpReadme_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menuHelpReadme.Click
             Try
-                Process.Start(Application.StartupPath & "\Readme_En" & ".txt")
+                Process.Start(Application.StartupPath & "\Readme_En.txt")
             Catch
                 Dim msg As String = "Readme file is not found.    "
                 MessageBox.Show(msg, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Information)
