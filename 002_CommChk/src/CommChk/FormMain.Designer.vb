@@ -10,8 +10,7 @@ Namespace CommChk
         '
         Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
             If disposing Then
-                If components Is Nothing Then
-                Else
+                If Not (components Is Nothing) Then
                     components.Dispose()
                 End If
             End If
