@@ -773,8 +773,6 @@ Namespace CommChk
         End Sub
 
         Private Sub FormMain_Closing(ByVal sender As Object, ByVal e As ComponentModel.CancelEventArgs) Handles MyBase.Closing
-            Const confirmation As Boolean = True
-
             Dim ret As DialogResult
 
             ' The license dialog's Cancel sets this flag so the form closes without asking again.
@@ -782,7 +780,7 @@ Namespace CommChk
                 Dim msg As String = "Do you permit of closing this software?    "
                 ret = MessageBox.Show(msg, "Confirmation", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
                 If ret = DialogResult.Cancel Then
-                    e.Cancel = confirmation
+                    e.Cancel = True
                     Exit Sub
                 End If
             End If
