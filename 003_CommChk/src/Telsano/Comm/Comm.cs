@@ -492,13 +492,13 @@ namespace Telsano.Comm
         private void set_DCB_fBitFields(DCB_fBitFields f, int value)
         {
             // For example, fRtsControl 2048 doubles to 4096, which is bit 12 of the native field.
-            int bitlenght = (int)f * 2;
-            if( bitlenght == 0) {
-                bitlenght = 1;
+            int mask = (int)f * 2;
+            if( mask == 0) {
+                mask = 1;
             }
 
             // Covers both bits of a two-bit field: 4096 + 8192 = 12288 for fRtsControl.
-            int mask2bits = bitlenght + bitlenght * 2;
+            int mask2bits = mask + mask * 2;
 
             switch (f) {
                 case DCB_fBitFields.fDtrControl:
@@ -507,10 +507,10 @@ namespace Telsano.Comm
                     _dcb.fBitFields &= ~mask2bits;
                     switch (value) {
                         case 1:
-                            _dcb.fBitFields |= bitlenght;
+                            _dcb.fBitFields |= mask;
                             break;
                         case 2:
-                            _dcb.fBitFields |= bitlenght * 2;
+                            _dcb.fBitFields |= mask * 2;
                             break;
                         case 3:
                             _dcb.fBitFields |= mask2bits;
@@ -522,9 +522,9 @@ namespace Telsano.Comm
                 default:
                     // Any nonzero value sets a one-bit flag.
                     if (value == 0) {
-                        _dcb.fBitFields &= ~bitlenght;
+                        _dcb.fBitFields &= ~mask;
                     } else {
-                        _dcb.fBitFields |= bitlenght;
+                        _dcb.fBitFields |= mask;
                     }
                     break;
             }
