@@ -226,8 +226,8 @@ namespace Telsano.Comm
         {
             _portNumber = 1;
             _timeOut = 1000;
-            _writeBufferSize = 1024 * 100;
-            _readBufferSize = 1024 * 100;
+            _writeBufferSize = ONE_K * 100;
+            _readBufferSize = ONE_K * 100;
 
             // The caller must set the length to the marshalled size before the struct goes to the
             // API.
