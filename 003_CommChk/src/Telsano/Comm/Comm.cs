@@ -244,8 +244,8 @@ namespace Telsano.Comm
             _dcb.XonLim = ONE_K;
             _dcb.XoffLim = ONE_K;
             _dcb.ByteSize = 8;
-            _dcb.Parity = 0;		// NoParity
-            _dcb.StopBits = 0;		// OneStopBit
+            _dcb.Parity = (byte)AwParity.None;
+            _dcb.StopBits = (byte)AwStopBits.One;
             // 0x11 and 0x13 are the standard XON and XOFF control characters.
             _dcb.XonChar = (char)0x11;
             _dcb.XoffChar = (char)0x13;
