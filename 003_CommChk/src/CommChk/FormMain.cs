@@ -217,7 +217,7 @@ namespace CommChk
 					{
 						try
 						{
-							bytesReturn[i] = (byte)Convert.ToByte(pieceArray[i], 16);
+							bytesReturn[i] = Convert.ToByte(pieceArray[i], 16);
 						}
 						catch
 						{
@@ -245,7 +245,7 @@ namespace CommChk
 					{
 						try
 						{
-							bytesReturn[j] = (byte)Convert.ToByte(pieceArray[j], 10);
+							bytesReturn[j] = Convert.ToByte(pieceArray[j], 10);
 						}
 						catch
 						{
