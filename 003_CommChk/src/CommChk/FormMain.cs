@@ -313,7 +313,7 @@ namespace CommChk
 						// buffer is filled, which lets a new chunk continue that line rather than
 						// start a fresh one. Example: a buffer of 62 characters gives 62 % 50 =
 						// 12, meaning 4 bytes are already on the line.
-						boundary = _sbBuff_R.Length % (16 * 3 + 2);
+						boundary = _sbBuff_R.Length % (LINE_BYTES_HEX * 3 + 2);
 					}
 					for (int i = 0; i < len; i++)
 					{
@@ -321,7 +321,7 @@ namespace CommChk
 						boundary += 3;
 						// A break is added after every 16th hex entry; each entry, including the
 						// last one on the line, keeps its trailing space.
-						if (16 * 3 <= boundary)
+						if (LINE_BYTES_HEX * 3 <= boundary)
 						{
 							sbReturn.Append("\r\n");
 							boundary = 0;
@@ -335,13 +335,13 @@ namespace CommChk
 						// Decimal lines hold 12 entries of 4 characters ("255 ") plus CRLF, so 50
 						// characters. The same modulo continues a partly filled line across
 						// separate reads.
-						boundary = _sbBuff_R.Length % (12 * 4 + 2);
+						boundary = _sbBuff_R.Length % (LINE_BYTES_DECIMAL * 4 + 2);
 					}
 					for (int j = 0; j < len; j++)
 					{
 						sbReturn.Append(_decimal[srcBytes[j]] + " ");
 						boundary += 4;
-						if (12 * 4 <= boundary)
+						if (LINE_BYTES_DECIMAL * 4 <= boundary)
 						{
 							sbReturn.Append("\r\n");
 							boundary = 0;
