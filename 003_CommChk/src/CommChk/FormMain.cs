@@ -122,9 +122,9 @@ namespace CommChk
 			comboModeR.SelectedIndex = 0;
 
 			//set value of format for data view
-			Font FONT_COURIER = new Font("Courier New", 9);
-			textDataW.Font = FONT_COURIER;
-			textDataR.Font = FONT_COURIER;
+			Font dataFont = new Font("Courier New", 9);
+			textDataW.Font = dataFont;
+			textDataR.Font = dataFont;
 		}
 
 		private void beginCommLoop()
