@@ -129,10 +129,6 @@ namespace CommChk
 
 		private void beginCommLoop()
 		{
-			// This value is ten million divided by the baud rate. At 9600 baud it comes to 1041.
-			// It is computed once per connection.
-			int parTimeMs = 10 * 1000 * 1000 / _comm.BaudRate;
-
 			// The loop runs on the UI thread. It starts inside the Connect checkbox handler and
 			// does not return until _connected becomes false. Application.DoEvents keeps the form
 			// responsive, so clicks, including the one that unchecks Connect, are handled from
