@@ -172,7 +172,7 @@ namespace Telsano.Comm
                                         fOutX: 1,    //出力時のXON/XOFNの感知
                                         fInX: 1,    //受信時のXON/XOFNの感知
                                         fErrorChar: 1,    // 有効にした場合は、パリティエラーを 変換する
-                                        fNull: 1,    // littleean に設定すると、NULLバイトを除去する
+                                        fNull: 1,    // TRUE に設定すると、NULLバイトを除去する
                                         fRtsControl: 2,    // RTSフロー制御の種別
                                         fAbortOnError: 1,    // 有効にした場合、エラーのある受信はアボートする
                                         fDummy2: 17;    // 未使用
