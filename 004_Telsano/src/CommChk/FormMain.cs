@@ -1642,8 +1642,8 @@ namespace CommChk
 		#region Event operation of MenuBar
 		private void menuFileOpenW_Click(object sender, System.EventArgs e)
 		{
-			string	fileter		= "Binary files (*.bin)|*.bin|Data files (*.dat)|*.dat|Text files (*.txt)|*.txt|All files (*.*)|*.*";
-			string	filename	= Telsano.IO.AwFileDialog.GetOpenFileName("Load Send Data", "", fileter);
+			string	filter		= "Binary files (*.bin)|*.bin|Data files (*.dat)|*.dat|Text files (*.txt)|*.txt|All files (*.*)|*.*";
+			string	filename	= Telsano.IO.AwFileDialog.GetOpenFileName("Load Send Data", "", filter);
 			
 			this.Update();
 			
@@ -1690,8 +1690,8 @@ namespace CommChk
 
 		private void menuFileOpenR_Click(object sender, System.EventArgs e)
 		{
-			string	fileter		= "Binary files (*.bin)|*.bin|Data files (*.dat)|*.dat|Text files (*.txt)|*.txt|All files (*.*)|*.*";
-			string	filename	= Telsano.IO.AwFileDialog.GetOpenFileName("Load Receive Data", "", fileter);
+			string	filter		= "Binary files (*.bin)|*.bin|Data files (*.dat)|*.dat|Text files (*.txt)|*.txt|All files (*.*)|*.*";
+			string	filename	= Telsano.IO.AwFileDialog.GetOpenFileName("Load Receive Data", "", filter);
 			
 			this.Update();
 			
@@ -1746,8 +1746,8 @@ namespace CommChk
 			// The text is formatted first, so the saved bytes match what is shown in the text box.
 			buttonFormatW_Click(null, null);
 
-			string	fileter		= "Binary files (*.bin)|*.bin|Data files (*.dat)|*.dat|Text files (*.txt)|*.txt|All files (*.*)|*.*";
-			string	filename	= Telsano.IO.AwFileDialog.GetSaveFileName("Save Send Data", "", "", fileter);
+			string	filter		= "Binary files (*.bin)|*.bin|Data files (*.dat)|*.dat|Text files (*.txt)|*.txt|All files (*.*)|*.*";
+			string	filename	= Telsano.IO.AwFileDialog.GetSaveFileName("Save Send Data", "", "", filter);
 			
 			this.Update();
 			
@@ -1815,8 +1815,8 @@ namespace CommChk
 			// The receive text is formatted first, so the saved bytes match what is shown.
 			buttonFormatR_Click(null, null);
 
-			string	fileter		= "Binary files (*.bin)|*.bin|Data files (*.dat)|*.dat|Text files (*.txt)|*.txt|All files (*.*)|*.*";
-			string	filename	= Telsano.IO.AwFileDialog.GetSaveFileName("Save Receive Data", "", "", fileter);
+			string	filter		= "Binary files (*.bin)|*.bin|Data files (*.dat)|*.dat|Text files (*.txt)|*.txt|All files (*.*)|*.*";
+			string	filename	= Telsano.IO.AwFileDialog.GetSaveFileName("Save Receive Data", "", "", filter);
 			
 			this.Update();
 			
