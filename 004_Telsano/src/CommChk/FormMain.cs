@@ -1510,8 +1510,8 @@ namespace CommChk
 		{
 			// Calls from the loop thread are marshalled to the UI thread with a blocking Invoke.
 			if(target.InvokeRequired) {
-				Delegate_SetControlText dletInfo = new Delegate_SetControlText(setControlText_OnThread);
-				this.Invoke(dletInfo, new object[]{target, text});
+				Delegate_SetControlText callback = new Delegate_SetControlText(setControlText_OnThread);
+				this.Invoke(callback, new object[]{target, text});
 			} else {
 				target.Text = text;
 				// Update repaints at once, which matters while the single-thread loop is busy.
@@ -1524,8 +1524,8 @@ namespace CommChk
 		{
 			// Marshals to the UI thread in the same way as setControlText_OnThread.
 			if(target.InvokeRequired) {
-				Delegate_AppendText dletInfo = new Delegate_AppendText(appendText_OnThread);
-				this.Invoke(dletInfo, new object[]{target, text});
+				Delegate_AppendText callback = new Delegate_AppendText(appendText_OnThread);
+				this.Invoke(callback, new object[]{target, text});
 			} else {
 				target.AppendText(text);
 			}
