@@ -1030,7 +1030,7 @@ namespace CommChk
 		private void beginCommLoop()
 		{
 			byte[]	bufferDummy		= new byte[1];
-			byte[]	bufferOuter;
+			byte[]	bufferReceived;
 
 			// Ticks are 100 ns units, so 10000000 / BaudRate is the length of one bit, and ten
 			// bits are counted per byte. At 9600 baud this gives 10 * 1041 = 10410 ticks, about
@@ -1059,11 +1059,11 @@ namespace CommChk
 				// _connected is checked again because DoEvents above may have run the Disconnect
 				// handler and closed the port.
 				if(0 < _comm.ReadBufferDataSize && _connected) {
-					bufferOuter = _comm.ReadBinary();
+					bufferReceived = _comm.ReadBinary();
 					
 					// Text is built with appendText true, so hex and decimal line wrapping
 					// continues from the end of what is already shown.
-					string	dispBuff = convertToText(bufferOuter, _mode_R, true);
+					string	dispBuff = convertToText(bufferReceived, _mode_R, true);
 					if(_autoUpdateEnabled_R) {
 						appendText_OnThread(textDataR, dispBuff);
 					}
@@ -1074,7 +1074,7 @@ namespace CommChk
 					
 					_textChanged_R = true;
 					
-					_bytesLen_R += getArrayLength(bufferOuter);
+					_bytesLen_R += getArrayLength(bufferReceived);
 				}
 				
 				if(_enabled_LW) {
