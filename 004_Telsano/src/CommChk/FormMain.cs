@@ -1078,36 +1078,36 @@ namespace CommChk
 				}
 				
 				if(_enabled_LW) {
-					bool	_flagContinue = false;
+					bool	flagContinue = false;
 					// The index follows comboCondition: 0 always sends, 1 and 2 need CTS off or
 					// on, 3 and 4 need DSR off or on.
 					switch(_conditionIndex_LW) {
 					case 0:
-						_flagContinue = true;
+						flagContinue = true;
 						break;
 					case 1:
 						if(_comm.Cts == false) {
-							_flagContinue = true;
+							flagContinue = true;
 						}
 						break;
 					case 2:
 						if(_comm.Cts == true) {
-							_flagContinue = true;
+							flagContinue = true;
 						}
 						break;
 					case 3:
 						if(_comm.Dsr == false) {
-							_flagContinue = true;
+							flagContinue = true;
 						}
 						break;
 					case 4:
 						if(_comm.Dsr == true) {
-							_flagContinue = true;
+							flagContinue = true;
 						}
 						break;
 					}
 					
-					if(_flagContinue) {
+					if(flagContinue) {
 						// Each continuous byte is paced to the line speed. Byte n is written only
 						// after n * onebyteMinimumTicks + 1 ticks have passed since the start. At
 						// 9600 baud the third byte (n = 2) waits at least 20821 ticks.
