@@ -1111,7 +1111,7 @@ namespace CommChk
 						// Each continuous byte is paced to the line speed. Byte n is written only
 						// after n * onebyteMinimumTicks + 1 ticks have passed since the start. At
 						// 9600 baud the third byte (n = 2) waits at least 20821 ticks.
-						if(((long)(onebyteMinimumTicks * (long)_wroteCount_LW) + 1) <= (System.DateTime.Now.Ticks - _startTicks_LW) && _connected) {
+						if(((onebyteMinimumTicks * (long)_wroteCount_LW) + 1) <= (System.DateTime.Now.Ticks - _startTicks_LW) && _connected) {
 							bufferDummy[0] = _currentValue_LW;
 							
 							_comm.WriteBinary(bufferDummy);
