@@ -1923,13 +1923,13 @@ namespace CommChk
 				// using closes the response and the file also when the download fails, so the
 				// file can be deleted below.
 				int		b;
-				using(System.IO.Stream			target		= httpRes.GetResponseStream())
+				using(System.IO.Stream			resStream	= httpRes.GetResponseStream())
 				using(System.IO.FileStream		tmpFile		= new System.IO.FileStream(tmpFilePath, 
 					System.IO.FileMode.Create, 
 					System.IO.FileAccess.Write
 				)) {
 					while(true) {
-						b = target.ReadByte();
+						b = resStream.ReadByte();
 						if(b == -1) { break; }
 						tmpFile.WriteByte(System.Convert.ToByte(b));
 					}
