@@ -1454,9 +1454,9 @@ namespace CommChk
 				}
 				else
 				{
-					Int32 sixe = getArrayLength(_bytesWaiting_W);
-					_bytesWaiting_W = getNewLengthArray(_bytesWaiting_W, sixe + getArrayLength(wait));
-					wait.CopyTo(_bytesWaiting_W, sixe);
+					Int32 waitingLength = getArrayLength(_bytesWaiting_W);
+					_bytesWaiting_W = getNewLengthArray(_bytesWaiting_W, waitingLength + getArrayLength(wait));
+					wait.CopyTo(_bytesWaiting_W, waitingLength);
 				}
 			}
 		}
