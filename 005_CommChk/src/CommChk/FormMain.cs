@@ -1240,12 +1240,12 @@ namespace CommChk
 					}
 				}
 
-				AwIni ini = new AwIni(dest);
+				AwIni updateIni = new AwIni(dest);
 
-				String date =    ini.GetValue("Data", "Date",    "");
-				String version = ini.GetValue("Data", "Version", "");
-				String address = ini.GetValue("Data", "URL",     "");
-				String info =    ini.GetValue("Data", "Message", "");
+				String date =    updateIni.GetValue("Data", "Date",    "");
+				String version = updateIni.GetValue("Data", "Version", "");
+				String address = updateIni.GetValue("Data", "URL",     "");
+				String info =    updateIni.GetValue("Data", "Message", "");
 
 				Version newVer  = new Version(Application.ProductVersion);
 				// An empty or malformed Version entry makes this constructor throw, which ends up
