@@ -1247,12 +1247,12 @@ namespace CommChk
 				String address = updateIni.GetValue("Data", "URL",     "");
 				String info =    updateIni.GetValue("Data", "Message", "");
 
-				Version newVer  = new Version(Application.ProductVersion);
+				Version currentVer  = new Version(Application.ProductVersion);
 				// An empty or malformed Version entry makes this constructor throw, which ends up
 				// in the catch as a failed check.
 				Version latestV  = new Version(version);
 
-				Int32 compared = newVer.CompareTo(latestV);
+				Int32 compared = currentVer.CompareTo(latestV);
 
 				// A running version equal to or newer than the published one counts as up to date.
 				if (0 <= compared)
