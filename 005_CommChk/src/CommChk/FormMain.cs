@@ -913,9 +913,7 @@ namespace CommChk
 		{
 			if (!_immediateCloseRequested)
 			{
-				String altText = "Do you permit of closing this software?    ";
-
-				DialogResult result = MessageBox.Show(altText, "Confirmation", MessageBoxButtons.OKCancel, MessageBoxIcon.Asterisk);
+				DialogResult result = MessageBox.Show("Do you permit of closing this software?    ", "Confirmation", MessageBoxButtons.OKCancel, MessageBoxIcon.Asterisk);
 
 				if (result == DialogResult.Cancel)
 				{
@@ -1095,9 +1093,7 @@ namespace CommChk
 				}
 				catch
 				{
-					String altText1 = "Cannot save as this filename.    ";
-
-					MessageBox.Show(altText1, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+					MessageBox.Show("Cannot save as this filename.    ", "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 
 					return;
 				}
@@ -1118,9 +1114,7 @@ namespace CommChk
 
 				Cursor.Current = Cursors.Default;
 
-				String altText2 = "Saved send data.    ";
-
-				MessageBox.Show(altText2, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+				MessageBox.Show("Saved send data.    ", "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 			}
 		}
 
@@ -1154,9 +1148,7 @@ namespace CommChk
 				}
 				catch
 				{
-					String altText1 = "Cannot save as this filename.    ";
-
-					MessageBox.Show(altText1, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+					MessageBox.Show("Cannot save as this filename.    ", "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 
 					return;
 				}
@@ -1177,9 +1169,7 @@ namespace CommChk
 
 				Cursor.Current = Cursors.Default;
 
-				String altText2 = "Saved receive data.    ";
-
-				MessageBox.Show(altText2, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+				MessageBox.Show("Saved receive data.    ", "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 			}
 		}
 
@@ -1196,8 +1186,7 @@ namespace CommChk
 			}
 			catch
 			{
-				String altText = "Readme file is not found.    ";
-				MessageBox.Show(altText, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+				MessageBox.Show("Readme file is not found.    ", "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 			}
 		}
 
@@ -1523,8 +1512,7 @@ namespace CommChk
 				}
 				else
 				{
-					String altText = "The relation between the minimum value and maximum value is not right.    ";
-					MessageBox.Show(altText, "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+					MessageBox.Show("The relation between the minimum value and maximum value is not right.    ", "Confirmation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 					// Unchecking here re-enters this handler, which unlocks the combos and clears
 					// _enabled_LW.
 					checkContinuous.Checked = false;
