@@ -455,7 +455,7 @@ namespace Telsano.Comm
 		{
 			get
 			{
-				byte value;
+				AwHandshake value;
 				// The checks run in this order, so a DCB with both XON/XOFF and a hardware flag
 				// reports XOnXOff. 0x0300 tests fOutX/fInX (bits 8-9). 0x2000 tests the handshake
 				// value of the RTS field, and 0x0020 that of the DTR field.
@@ -464,25 +464,25 @@ namespace Telsano.Comm
 				// Xon/Xoff (fOutX, fInX)
 				if (0 != (handshake & 0x0300))
 				{
-					value = (byte)AwHandshake.XOnXOff;
+					value = AwHandshake.XOnXOff;
 				}
 				// RTS/CTS (RTS_CONTROL_HANDSHAKE)
 				else if (0 != (handshake & 0x2000))
 				{
-					value = (byte)AwHandshake.RtsCts;
+					value = AwHandshake.RtsCts;
 				}
 				// DTR/DSR (DTR_CONTROL_HANDSHAKE)
 				else if (0 != (handshake & 0x0020))
 				{
-					value = (byte)AwHandshake.DtrDsr;
+					value = AwHandshake.DtrDsr;
 				}
 				// None
 				else
 				{
-					value = (byte)AwHandshake.None;
+					value = AwHandshake.None;
 				}
 
-				return (AwHandshake)value;
+				return value;
 			}
 
 			set
