@@ -774,7 +774,6 @@ namespace Telsano.Comm
 			if (_handle.ToInt32() != -1)
 			{
 				int[] resultArray = new int[4];
-				bool res=false;
 
 				// All four setup calls run even if an earlier one fails. Any zero result closes
 				// the handle and makes OpenPort return false.
@@ -803,8 +802,7 @@ namespace Telsano.Comm
 					}
 				}
 
-				res = true;
-				return res;
+				return true;
 			}
 			else
 			{
