@@ -1027,14 +1027,14 @@ namespace Telsano.Comm
 		/// <param name="value">A new value of selected bits.</param>
 		private void set_DCB_fBitFields(DCB_fBitFields f, int value)
 		{
-			// Example: fDtrControl (8) gives mask 16 and bitLength 48, covering bits 4-5. A value
+			// Example: fDtrControl (8) gives mask 16 and mask2bits 48, covering bits 4-5. A value
 			// of 2 then writes 32 into that field.
 			int mask = ((int)f) * 2;
 			if(0 == mask)
 			{
 				mask = 1;
 			}
-			int bitLength = mask + (mask * 2);
+			int mask2bits = mask + (mask * 2);
 
 			switch(f)
 			{
@@ -1043,7 +1043,7 @@ namespace Telsano.Comm
 				case DCB_fBitFields.fRtsControl:
 					// Two-bit fields are cleared first, so a value of 0, or any value outside 1-3,
 					// leaves the field at 0.
-					_dcb.fBitFields &= (~bitLength);
+					_dcb.fBitFields &= (~mask2bits);
 					
 					switch(value)
 					{
@@ -1054,7 +1054,7 @@ namespace Telsano.Comm
 							_dcb.fBitFields |= (mask * 2);
 							break;
 						case 3:
-							_dcb.fBitFields |= bitLength;
+							_dcb.fBitFields |= mask2bits;
 							break;
 					}
 					break;
