@@ -272,10 +272,10 @@ namespace CommChk
 			comboCondition.SelectedIndex = 0;
 
 
-			Font source = new Font("Courier New", 9);
+			Font dataFont = new Font("Courier New", 9);
 
-			this.textDataW.Font = source;
-			this.textDataR.Font = source;
+			this.textDataW.Font = dataFont;
+			this.textDataR.Font = dataFont;
 		}
 
 		// 通信ループの開始
