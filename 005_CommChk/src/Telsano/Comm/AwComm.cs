@@ -48,8 +48,8 @@ namespace Telsano.Comm
 		/// These are distinct high bits, so adding them equals OR-ing them: 0xC0000000 requests
 		/// both read and write access.
 		/// </summary>
-		private const uint GENERIC_READ			= (uint)0x80000000;
-		private const uint GENERIC_WRITE		= (uint)0x40000000;
+		private const uint GENERIC_READ			= 0x80000000;
+		private const uint GENERIC_WRITE		= 0x40000000;
 
 		private const int ONE_K = 1024;
 		private const int ONE_M = 1024 * 1024;
