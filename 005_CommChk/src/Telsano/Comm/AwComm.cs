@@ -895,11 +895,11 @@ namespace Telsano.Comm
 		/// <returns>A array of binary data received. .If a receive data is to none, a return value is null.</returns>
 		public byte[] ReadBinary()
 		{
-			int no = 0;
+			int err = 0;
 
 			// Reads exactly what is queued now. An empty queue returns null through the readLength
 			// check, the same result as a failure.
-			if (0 == apiClearCommError(_handle, ref no, ref _comstat))
+			if (0 == apiClearCommError(_handle, ref err, ref _comstat))
 			{
 				return null;
 			}
@@ -914,7 +914,7 @@ namespace Telsano.Comm
 		/// <returns>A array of binary data received.If a receive data is to none, a return value is null.</returns>
 		public byte[] ReadBinary(int readLength)
 		{
-			int no = 0;
+			int readCount = 0;
 
 			// This check must come before the allocation, because dstData[0] below would throw on
 			// an empty array.
@@ -925,11 +925,11 @@ namespace Telsano.Comm
 			
 			byte[] dstData = new byte[readLength];
 
-			int res = apiReadFile(_handle, ref dstData[0], readLength, ref no, 0);
+			int res = apiReadFile(_handle, ref dstData[0], readLength, ref readCount, 0);
 
 			// If fewer bytes arrive before the timeout, the bytes already read are discarded and
 			// null is returned.
-			if( res != 0 && readLength == no)
+			if( res != 0 && readLength == readCount)
 			{
 				return dstData;
 
